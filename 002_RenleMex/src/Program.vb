@@ -1,0 +1,27 @@
+Imports System.ServiceProcess
+Imports System.Windows
+Imports System.Windows.Forms
+
+Module Program
+
+    ''' <summary>
+    ''' Windows Forms needs a single-threaded apartment.
+    ''' </summary>
+    <STAThread()>
+    Public Sub Main()
+        ' Si se ejecuta como consola o interactivo
+        If System.Environment.UserInteractive Then
+            ' Es para que se vean bien los controles
+            Application.EnableVisualStyles()
+            Application.SetCompatibleTextRenderingDefault(False)
+            ' Se crea una aplicacion de Windows
+            Application.Run(New frmPrincipal)
+        Else ' Si se ejecuta como servicio de windows
+            ' Se crea un servidor y se ejecuta
+            Dim servicio As New ServicioPooleador()
+            ' Blocks until the service stops; works only when launched by the service manager.
+            ServiceBase.Run(servicio)
+        End If
+    End Sub
+
+End Module
