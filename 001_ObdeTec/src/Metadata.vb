@@ -7,9 +7,9 @@ Public NotInheritable Class Metadata
 
     ''' <summary>
     ''' Runs in its own transaction on the shared conexion and returns the procedure's RETURN value.
-    ''' fechaCancelacion is untyped, so DBNull.Value can be passed to send NULL.
+    ''' fechaCancelacion is an Object, so DBNull.Value can be passed to send NULL.
     ''' </summary>
-    Public Shared Function ActualizarEstatusFacturaMetadata(uuid As String, estatus As String, fechaCancelacion) As Integer
+    Public Shared Function ActualizarEstatusFacturaMetadata(uuid As String, estatus As String, fechaCancelacion As Object) As Integer
         Dim cmd As New SqlCommand()
         Dim idActualizado As Integer = 0
 

@@ -1,6 +1,6 @@
 Imports System.IO
 Imports RenleMex.wsBuzonSAT
-Imports RenleMex.RenleMex.LogicaNegocios
+Imports RenleMex.LogicaNegocios
 
 ''' <summary>
 ''' Registers tax-mailbox notifications read from "buzon_sat*.txt" files through web services,

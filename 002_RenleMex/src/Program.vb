@@ -9,8 +9,9 @@ Module Program
     ''' </summary>
     <STAThread()>
     Public Sub Main()
-        ' Si se ejecuta como consola o interactivo
-        If System.Environment.UserInteractive Then
+        ' Si se ejecuta como consola o interactivo; Mono always reports False here, so there
+        ' only a start outside mono-service opens the window
+        If System.Environment.UserInteractive OrElse (Type.GetType("Mono.Runtime") IsNot Nothing AndAlso Not Environment.CommandLine.Contains("mono-service")) Then
             ' Es para que se vean bien los controles
             Application.EnableVisualStyles()
             Application.SetCompatibleTextRenderingDefault(False)

@@ -381,7 +381,12 @@ Public Class frmPrincipal
     ''' </summary>
     Private Function ObtenerServicio(NombreServicio As String) As ServiceController
         Dim serviciosEncontrados As ServiceController()
-        serviciosEncontrados = ServiceController.GetServices()
+        Try
+            serviciosEncontrados = ServiceController.GetServices()
+        Catch ex As NotImplementedException
+            ' No service manager on this platform (Mono): no service is installed
+            Return Nothing
+        End Try
         Dim servicio As ServiceController = serviciosEncontrados.FirstOrDefault(Function(s) s.ServiceName = NombreServicio)
         Return servicio
     End Function
@@ -425,7 +430,9 @@ Public Class frmPrincipal
                 lblEstadoServicio.ForeColor = System.Drawing.Color.ForestGreen
             End If
             lblDescripcionServicio.Text = Servicio.DisplayName
-            lblTipoInicioServicio.Text = Utilerias.ToSpanish(Servicio.StartType)
+            ' Late bound: Mono's ServiceController has no StartType, and an early-bound call keeps
+            ' this method from compiling there
+            lblTipoInicioServicio.Text = Utilerias.ToSpanish(CObj(Servicio).StartType)
             lblFrecuenciaEjecucion.Text = "Cada " & MyAppConfig.AppSettings.Settings("FrecuenciaMinsEjecucion").Value & " Minutos"
             lblDocumentosProcesados.Text = "0"
             lblErroresDocumentosProcesados.Text = "0"

@@ -5,7 +5,7 @@ Imports System.IO
 Imports System.Text
 Imports System.Text.RegularExpressions
 
-Namespace RenleMex.LogicaNegocios
+Namespace LogicaNegocios
 	''' <summary>
 	''' One notification line. Seccion and Tipo both hold the heading of the section it appeared
 	''' under.
