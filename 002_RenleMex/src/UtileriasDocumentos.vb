@@ -87,8 +87,9 @@ Public Class UtileriasDocumentos
         ' Copiar archivo origen a destino
         Try
             ' Any upload failure is rethrown as a plain Exception that carries the full
-            ' original exception text.
-            FtpMnger.copiarArchivo(rutaOrigen, rutaDestino)
+            ' original exception text. The HTTP file API takes the target folder and keeps the
+            ' local file name; FTP takes the whole remote path.
+            FtpMnger.copiarArchivo(rutaOrigen, If(TypeOf FtpMnger Is HttpFileApiManager, rutaParcial, rutaDestino))
         Catch ex As Exception
             Throw New Exception("No se pudo copiar el archivo '" & rutaOrigen & "' a '" & rutaDestino & "'. " & ex.ToString())
         End Try
