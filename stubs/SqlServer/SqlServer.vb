@@ -214,9 +214,10 @@ Class Sesion
         r.ReadUInt16() ' option flags
         Dim nombres As New List(Of String), valores As New List(Of Object)
         While r.BaseStream.Position < d.Length
-            nombres.Add(Texto(r, r.ReadByte()).TrimStart("@"c))
-            r.ReadByte() ' status flags
-            valores.Add(Valor(r))
+            Dim nombreParametro = Texto(r, r.ReadByte()).TrimStart("@"c)
+            Dim omitido = (r.ReadByte() And 2) <> 0 ' status: default value, i.e. not supplied
+            Dim dato = Valor(r)
+            If Not omitido Then nombres.Add(nombreParametro) : valores.Add(dato)
         End While
         Dim parametros As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
         Dim sentencias As List(Of String)
