@@ -124,7 +124,7 @@ Class Sesion
                 Catch ex As Exception
                     Console.WriteLine("SqlServer: " & ex.Message)
                     Err(50000, ex.Message)
-                    Done(&HFD, 2, 0, 0)
+                    Done(If(tipo = 3, &HFE, &HFD), 2, 0, 0)
                 End Try
                 Enviar()
             Loop
@@ -369,8 +369,9 @@ Class Sesion
             salida.SetLength(marca)
             Lite("ROLLBACK TO tds")
             Lite("RELEASE tds")
-            Console.WriteLine("SqlServer: " & ex.Message)
-            Err(50000, ex.Message)
+            Dim mensaje = ex.Message.Split({ControlChars.Cr, ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries).Last() ' past "SQLite error"
+            Console.WriteLine("SqlServer: " & mensaje)
+            Err(50000, mensaje)
             Return False
         End Try
     End Function
