@@ -28,15 +28,15 @@ Public Class ProcesadoresTests
     End Sub
 
     ''' <summary>
-    ''' Writes prefijo-name.pdf holding lineas into a new folder, runs procesar over it and checks the
-    ''' upload under remota, the copy in RutaProces, the source gone and the log line; returns the
-    ''' record stored last in tabla.
+    ''' Writes nombre (its {0} a new guid) holding lineas, a PDF or a text, into a new folder, runs procesar
+    ''' over it and checks the upload under remota, the copy in RutaProces, the source gone and the
+    ''' log line; returns the record stored last in tabla.
     ''' </summary>
-    Private Function ProcesarPdf(procesar As Func(Of String(), String, Boolean, Boolean, Boolean, String, Action(Of ProgresoProcesamiento), String),
-                                 prefijo As String, remota As String, evento As String, tabla As String, ParamArray lineas() As String) As DataRow
+    Private Function ProcesarArchivo(procesar As Func(Of String(), String, Boolean, Boolean, Boolean, String, Action(Of ProgresoProcesamiento), String),
+                                     nombre As String, remota As String, evento As String, tabla As String, ParamArray lineas() As String) As DataRow
         Dim carpeta = Entrada()
-        Dim nombre = prefijo & Guid.NewGuid().ToString("N") & ".pdf"
-        CrearPdf(Path.Combine(carpeta, nombre), lineas)
+        nombre = String.Format(nombre, Guid.NewGuid().ToString("N"))
+        If nombre.EndsWith(".pdf") Then CrearPdf(Path.Combine(carpeta, nombre), lineas) Else File.WriteAllLines(Path.Combine(carpeta, nombre), lineas)
 
         procesar({carpeta}, "0", False, True, True, _proces, AddressOf Progreso)
 
@@ -48,10 +48,55 @@ Public Class ProcesadoresTests
         Return Registros(tabla).Last()
     End Function
 
+    ''' <summary>A CFDI 4.0 with the cfdi:/tfd: prefixes: one concept of 2 x 500 and IVA 160.</summary>
+    Private Shared Function Cfdi(serie As String, folio As String, uuid As String) As String
+        Return "<?xml version=""1.0"" encoding=""UTF-8""?>" &
+            "<cfdi:Comprobante xmlns:cfdi=""http://www.sat.gob.mx/cfd/4"" xmlns:tfd=""http://www.sat.gob.mx/TimbreFiscalDigital"" Version=""4.0"" Serie=""" & serie & """ Folio=""" & folio & """ Fecha=""2024-03-15T10:30:00"" SubTotal=""1000.00"" Total=""1160.00"" Moneda=""MXN"" MetodoPago=""PUE"" TipoDeComprobante=""I"" NoCertificado=""00001000000504465028"">" &
+            "<cfdi:Emisor Rfc=""EEE010101EE1"" Nombre=""EMISOR DEMO"" RegimenFiscal=""601""/>" &
+            "<cfdi:Receptor Rfc=""RRR010101RR1"" Nombre=""RECEPTOR DEMO"" DomicilioFiscalReceptor=""06600""/>" &
+            "<cfdi:Conceptos><cfdi:Concepto Cantidad=""2"" Unidad=""Pieza"" NoIdentificacion=""P1"" Descripcion=""Servicio contable"" ValorUnitario=""500.00"" Importe=""1000.00""/></cfdi:Conceptos>" &
+            "<cfdi:Impuestos TotalImpuestosTrasladados=""160.00""><cfdi:Traslados><cfdi:Traslado Impuesto=""002"" Base=""1000.00"" Importe=""160.00""/></cfdi:Traslados></cfdi:Impuestos>" &
+            "<cfdi:Complemento><tfd:TimbreFiscalDigital UUID=""" & uuid & """/></cfdi:Complemento></cfdi:Comprobante>"
+    End Function
+
+    <Fact>
+    Public Sub Facturas_YMetadata_RegistranSubenYMarcanElEstatus()
+        Dim raiz = Entrada()
+        Dim ingresos = Path.Combine(raiz, "Ingresos - emitidos")
+        Directory.CreateDirectory(ingresos)
+        Dim u = Enumerable.Range(0, 3).Select(Function(x) Guid.NewGuid().ToString().ToUpper()).ToArray()
+        File.WriteAllText(Path.Combine(raiz, "f1.xml"), Cfdi("A", "200", u(0)))
+        File.WriteAllText(Path.Combine(raiz, "f1.pdf"), "pdf")
+        File.WriteAllText(Path.Combine(raiz, "f2.xml"), Cfdi("B", "201", u(1)))
+        File.WriteAllText(Path.Combine(ingresos, "f3.xml"), Cfdi("C", "300", u(2)))
+        File.WriteAllText(Path.Combine(raiz, "sin.xml"), "<cfdi:Comprobante/>")
+        File.WriteAllLines(Path.Combine(ingresos, "meta.txt"), {"Uuid~Estatus~FechaCancelacion", u(0) & "~0~2024-05-01", u(2) & "~1~"})
+        File.WriteAllLines(Path.Combine(raiz, "otro.txt"), {"Uuid~Estatus~FechaCancelacion", u(1) & "~0~2024-05-01"})
+
+        Documentos.Procesar({raiz}, "0", 0, 1, 2, 3, 4, 5, 6, "0004", True, True, True, _proces, AddressOf Progreso)
+        Documentos.ProcesarMetadata({raiz}, "0", True, True, True, _proces, AddressOf Progreso)
+
+        Assert.Equal({"Archivo sin Declaración XML: " & Path.Combine(raiz, "sin.xml")}, _errores)
+        Dim remota = Path.Combine(RunDir, "ftp", "0", "RRR010101RR1", "EEE010101EE1")
+        Assert.All({"A200.xml", "A200.pdf", "201.xml", "300.xml"}, Sub(f) Assert.True(File.Exists(Path.Combine(remota, f)), f))
+        Assert.All({"f1.xml", "f1.pdf", "f2.xml", "f3.xml"}, Sub(f) Assert.True(File.Exists(Path.Combine(_proces, "RRR010101RR1", "EEE010101EE1", f)), f))
+        Assert.Equal({"otro.txt", "sin.xml"}, Directory.GetFiles(raiz, "*", SearchOption.AllDirectories).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f))
+        Assert.True(File.Exists(Path.Combine(_proces, "meta.txt")))
+
+        Dim receptor = Registros("EmpresaReceptora").Single(Function(e) e("RFC") = "RRR010101RR1" AndAlso e("idCliente") = "0")
+        Dim facturas = u.Select(Function(x) Registros("Factura").Single(Function(f) f("uuid") = x)).ToArray()
+        Assert.Equal({"200 A 1000 1160 160 1 " & receptor("Id") & " Biblioteca/0/RRR010101RR1/EEE010101EE1/A200.xml Biblioteca/0/RRR010101RR1/EEE010101EE1/A200.pdf Cancelado 2024-05-01",
+                      "201 B 1000 1160 160 1 " & receptor("Id") & " Biblioteca/0/RRR010101RR1/EEE010101EE1/201.xml   ",
+                      "300 C 1000 1160 160 2 " & receptor("Id") & " Biblioteca/0/RRR010101RR1/EEE010101EE1/300.xml  Vigente "},
+                     facturas.Select(Function(f) String.Join(" ", f("Folio"), f("Serie"), f("SubTotal"), f("Total"), f("iva"), f("IdCentroDeCostos"), f("IdEmpresaReceptora"), f("Xml"), f("Pdf"), f("estatus"), f("fechaCancelacionStr"))))
+        Dim concepto = Registros("Factura_lstConceptos").Single(Function(c) c("IdRegistro") = facturas(0)("Id"))
+        Assert.Equal("2 Pieza P1 Servicio contable 500 1000", String.Join(" ", concepto("Cantidad"), concepto("Unidad"), concepto("NoIdentidicacion"), concepto("Descripcion"), concepto("ValorUnitario"), concepto("Importe")))
+    End Sub
+
     <Fact>
     Public Sub OpinionCumplimiento_RegistraYSubeElPdf()
         Dim id = Receptor("AAA010101AAA")
-        Dim r = ProcesarPdf(AddressOf OpinionCumplimiento.ProcesarOpinionesCumplimiento, "OP", "AAA010101AAA/OP", "PDF de opinión de cumplimiento procesado:", "OpinionCumplimiento",
+        Dim r = ProcesarArchivo(AddressOf OpinionCumplimiento.ProcesarOpinionesCumplimiento, "OP{0}.pdf", "AAA010101AAA/OP", "PDF de opinión de cumplimiento procesado:", "OpinionCumplimiento",
             "Opinión del cumplimiento de obligaciones fiscales",
             "RFC Folio",
             "AAA010101AAA 24NA1234567",
@@ -68,7 +113,7 @@ Public Class ProcesadoresTests
 
     <Fact>
     Public Sub DIOT_RegistraYSubeElPdf()
-        Dim r = ProcesarPdf(AddressOf DIOT.ProcesarDIOTs, "DIOT", "AAA010101AAA/DIOT", "PDF de DIOT procesado:", "DIOT",
+        Dim r = ProcesarArchivo(AddressOf DIOT.ProcesarDIOTs, "DIOT{0}.pdf", "AAA010101AAA/DIOT", "PDF de DIOT procesado:", "DIOT",
             "Declaración Informativa de Operaciones con Terceros",
             "RFC: AAA010101AAA",
             "Denominación o razón social: EMPRESA DEMO SA DE CV",
@@ -87,7 +132,7 @@ Public Class ProcesadoresTests
 
     <Fact>
     Public Sub Anuales_RegistraConSusConceptosYSubeElPdf()
-        Dim r = ProcesarPdf(AddressOf Anuales.ProcesaAnuales, "ADyP", "AAA010101AAA/Anuales", "PDF de anual procesado:", "Anual",
+        Dim r = ProcesarArchivo(AddressOf Anuales.ProcesaAnuales, "ADyP{0}.pdf", "AAA010101AAA/Anuales", "PDF de anual procesado:", "Anual",
             "Declaración del ejercicio",
             "RFC: AAA010101AAA",
             "Denominación o razón social: EMPRESA DEMO SA DE CV",
@@ -111,7 +156,7 @@ Public Class ProcesadoresTests
 
     <Fact>
     Public Sub DefinitivosOProvisionales_RegistraConSusConceptosYSubeElPdf()
-        Dim r = ProcesarPdf(AddressOf DefinitivosOProvisionales.ProcesaDyP, "DyP", "AAA010101AAA/DefinitivosOProvisionales", "PDF de definitivos o provisionales procesado:", "DefinitivoYProvisional",
+        Dim r = ProcesarArchivo(AddressOf DefinitivosOProvisionales.ProcesaDyP, "DyP{0}.pdf", "AAA010101AAA/DefinitivosOProvisionales", "PDF de definitivos o provisionales procesado:", "DefinitivoYProvisional",
             "Declaración Provisional o Definitiva de Impuestos Federales",
             "RFC: AAA010101AAA",
             "Denominación o razón social: EMPRESA DEMO SA DE CV",
@@ -138,7 +183,7 @@ Public Class ProcesadoresTests
 
     <Fact>
     Public Sub ContabilidadElectronica_RegistraElAcuseYSubeElPdf()
-        Dim r = ProcesarPdf(AddressOf ContabilidadElectronica.ProcesarAcuses, "AR", "AAA010101AAA/ContabilidadElectronica", "PDF de Contabilidad Electrónica procesado: ", "AcuseContabilidad",
+        Dim r = ProcesarArchivo(AddressOf ContabilidadElectronica.ProcesarAcuses, "AR{0}.pdf", "AAA010101AAA/ContabilidadElectronica", "PDF de Contabilidad Electrónica procesado: ", "AcuseContabilidad",
             "ACUSE DE RECEPCIÓN",
             "Folio: 12345678",
             "Fecha y Hora de Recepción: 2024-03-15 10:30:00",
@@ -161,7 +206,7 @@ Public Class ProcesadoresTests
 
     <Fact>
     Public Sub ConstanciaFiscalSAT_RegistraLaConstanciaYSubeElPdf()
-        Dim r = ProcesarPdf(AddressOf ConstanciaFiscalSAT.ProcesaConstanciaFiscalSAT, "const_fiscal", "AAA010101AAA/constancia_fiscal", "PDF de constancia fiscal procesado:", "ConstanciaFiscal",
+        Dim r = ProcesarArchivo(AddressOf ConstanciaFiscalSAT.ProcesaConstanciaFiscalSAT, "const_fiscal{0}.pdf", "AAA010101AAA/constancia_fiscal", "PDF de constancia fiscal procesado:", "ConstanciaFiscal",
             "CÉDULA DE IDENTIFICACIÓN FISCAL",
             "Lugar y Fecha de Emisión",
             "CUAUHTEMOC, CIUDAD DE MEXICO",
@@ -186,6 +231,64 @@ Public Class ProcesadoresTests
 
         Assert.Equal({"CUAUHTEMOC, CIUDAD DE MEXICOA 15 DE MARZO DE 2024", "AAA010101AAA", "EMPRESA DEMO SA DE CV", "SOCIEDAD ANONIMA DE CAPITAL VARIABLE", "06600", "REFORMA ", "100", "2 ", "JUAREZ", "CUAUHTEMOC ", "CIUDAD DE MEXICO ", "1 Servicios de contabilidad 100 01/01/2001", "General de Ley Personas Morales 01/01/2001"},
                      {r("LugarFechaEmision"), r("RFC"), r("RazonSocial"), r("RegimenCapital"), r("CodigoPostal"), r("NombreVialidad"), r("NumeroExterior"), r("NumeroInterior"), r("NombreColonia"), r("NombreLocalidad"), r("EntidadFederativa"), r("ActividadesEconomicas"), r("RegimenesFiscales")})
+    End Sub
+
+    <Theory>
+    <InlineData("SAT")>
+    <InlineData("IMSS")>
+    Public Sub Buzon_RegistraCadaAvisoConSuTipoYElReceptorYSubeElTxt(buzon As String)
+        Dim id = Receptor("BBB010101BBB")
+        Dim procesar As Func(Of String(), String, Boolean, Boolean, Boolean, String, Action(Of ProgresoProcesamiento), String) = AddressOf BuzonSAT.ProcesarBuzonSAT
+        If buzon = "IMSS" Then procesar = AddressOf BuzonIMSS.ProcesarBuzonIMSS
+
+        Dim r = ProcesarArchivo(procesar, "buzon_" & buzon.ToLower() & "{0}.txt", "BBB010101BBB/Buzon" & buzon, "TXT de Buzón " & buzon & " procesado:", "Buzon" & buzon,
+            "Notificaciones", "==============",
+            "folio: F1 | autoridad: SAT | acto administrativo: OFICIO | rfc: BBB010101BBB | fecha notificacion: 13/08/2026",
+            "", "Pendientes", "==========",
+            "folio: F2 | autoridad: SAT | acto administrativo: REQUERIMIENTO | rfc: BBB010101BBB | fecha notificacion: 12/08/2026")
+
+        Dim avisos = Registros("Buzon" & buzon & "_Notificacion").Where(Function(a) a("IdRegistro") = r("Id")).ToArray()
+        Assert.Equal({"F1 Notificado OFICIO " & id, "F2 Pendiente REQUERIMIENTO " & id}, avisos.Select(Function(a) String.Join(" ", a("Folio"), a("Tipo"), a("ActoAdministrativo"), a("IdEmpresaReceptora"))))
+        Assert.StartsWith("2026-08-13T00:00:00", avisos(0)("FechaHoraAviso").ToString())
+    End Sub
+
+    <Fact>
+    Public Sub UnaCarpetaQueNoExiste_SeDevuelveComoError()
+        Dim falta = Path.Combine(RunDir, "no-existe")
+        Dim procesadores As Func(Of String(), String, Boolean, Boolean, Boolean, String, Action(Of ProgresoProcesamiento), String)() = {
+            AddressOf OpinionCumplimiento.ProcesarOpinionesCumplimiento, AddressOf DIOT.ProcesarDIOTs, AddressOf Anuales.ProcesaAnuales,
+            AddressOf DefinitivosOProvisionales.ProcesaDyP, AddressOf ContabilidadElectronica.ProcesarAcuses, AddressOf BuzonSAT.ProcesarBuzonSAT,
+            AddressOf BuzonIMSS.ProcesarBuzonIMSS, AddressOf ConstanciaFiscalSAT.ProcesaConstanciaFiscalSAT, AddressOf Documentos.ProcesarMetadata}
+
+        Assert.All(procesadores, Sub(p) Assert.Equal("Error: La ruta especificada no existe: " & falta, p({falta}, "0", True, False, False, _proces, AddressOf Progreso)))
+    End Sub
+
+    <Theory>
+    <InlineData(False, "ftp")>
+    <InlineData(True, "archivos")>
+    Public Sub CopiarArchivoFTP_CreaLasCarpetasQueFaltanYSubeElArchivo(http As Boolean, carpeta As String)
+        Dim raiz = Path.Combine(RunDir, carpeta)
+        If Directory.Exists(Path.Combine(raiz, "ABC")) Then Directory.Delete(Path.Combine(raiz, "ABC"), True)
+        File.WriteAllText(Path.Combine(RunDir, "a.txt"), "hola")
+
+        If http Then ConApiHttp(AddressOf SubirA) Else SubirA()
+
+        Assert.Equal("hola", File.ReadAllText(Path.Combine(raiz, "ABC", "BuzonSAT", "a.txt")))
+    End Sub
+
+    Private Shared Sub SubirA()
+        UtileriasDocumentos.copiarArchivoFTP(Path.Combine(RunDir, "a.txt"), "ABC/BuzonSAT/a.txt", 0)
+    End Sub
+
+    <Fact>
+    Public Sub CopiarArchivoFTP_UnaSubidaFallidaLanzaConLosNombres()
+        Directory.CreateDirectory(Path.Combine(RunDir, "ftp", "ABC", "carpeta.txt"))
+        Dim origen = Path.Combine(Entrada(), "a.txt")
+        File.WriteAllText(origen, "hola")
+
+        Dim ex = Assert.ThrowsAny(Of Exception)(Sub() UtileriasDocumentos.copiarArchivoFTP(origen, "ABC/carpeta.txt", 0))
+
+        Assert.Contains("No se pudo copiar el archivo '" & origen & "' a 'ABC/carpeta.txt'", ex.Message)
     End Sub
 
 End Class
