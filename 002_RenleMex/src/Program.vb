@@ -15,8 +15,8 @@ Module Program
             ' Es para que se vean bien los controles
             Application.EnableVisualStyles()
             Application.SetCompatibleTextRenderingDefault(False)
-            ' Se crea una aplicacion de Windows
-            Application.Run(New frmPrincipal)
+            ' Se crea una aplicacion de Windows, on the default instance that frmConfigProcesamiento reads
+            Application.Run(My.Forms.frmPrincipal)
         Else ' Si se ejecuta como servicio de windows
             ' Se crea un servidor y se ejecuta
             Dim servicio As New ServicioPooleador()
