@@ -12,6 +12,9 @@ Module Program
         ' Si se ejecuta como consola o interactivo; Mono always reports False here, so there
         ' only a start outside mono-service opens the window
         If System.Environment.UserInteractive OrElse (Type.GetType("Mono.Runtime") IsNot Nothing AndAlso Not Environment.CommandLine.Contains("mono-service")) Then
+            ' Under Mono a web service call made on the UI thread can sit out its whole timeout
+            ' waiting on the WinForms synchronization context: the window runs without one there
+            If Type.GetType("Mono.Runtime") IsNot Nothing Then WindowsFormsSynchronizationContext.AutoInstall = False
             ' Es para que se vean bien los controles
             Application.EnableVisualStyles()
             Application.SetCompatibleTextRenderingDefault(False)

@@ -8,6 +8,11 @@ Imports RenleMex
 ' timer, which ticks inside their modal loop.
 Public Class VentanaTests
 
+    ''' <summary>The forms are built here as Program.Main builds them under Mono.</summary>
+    Shared Sub New()
+        WindowsFormsSynchronizationContext.AutoInstall = False
+    End Sub
+
     Private Shared ReadOnly TextoCuadro As FieldInfo = GetType(MessageBox).GetNestedType("MessageBoxForm", BindingFlags.NonPublic).GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
 
     ''' <summary>
