@@ -44,8 +44,13 @@ Public Class FtpManager
         End Using
     End Function
 
-    Private Function listar(path As String, metodo As String) As List(Of String)
-        Return ejecutar(path, metodo).Split({vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries).ToList()
+    ''' <summary>
+    ''' Names in the detailed listing of path: its folders (lines starting with "d") or its files.
+    ''' </summary>
+    Private Function listar(path As String, directorios As Boolean) As List(Of String)
+        Return ejecutar(path.TrimEnd("/"c) & "/", WebRequestMethods.Ftp.ListDirectoryDetails).Split({vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries).
+            Where(Function(l) l.StartsWith("d") = directorios).
+            Select(Function(l) l.Split(New Char() {" "c}, 9, StringSplitOptions.RemoveEmptyEntries).Last()).ToList()
     End Function
 
     ''' <summary>
@@ -106,19 +111,12 @@ Public Class FtpManager
         ejecutar(path, WebRequestMethods.Ftp.RemoveDirectory)
     End Sub
 
-    ''' <summary>
-    ''' Names of the folders in path, read from the detailed listing (lines starting with "d").
-    ''' </summary>
     Public Function obtenerDirectorios(path As String) As List(Of String) Implements FileManager.obtenerDirectorios
-        Return listar(path.TrimEnd("/"c) & "/", WebRequestMethods.Ftp.ListDirectoryDetails).
-            Where(Function(l) l.StartsWith("d")).
-            Select(Function(l) l.Split(New Char() {" "c}, 9, StringSplitOptions.RemoveEmptyEntries).Last()).ToList()
+        Return listar(path, True)
     End Function
 
     Public Function obtenerArchivosDirectorio(path As String) As List(Of String) Implements FileManager.obtenerArchivosDirectorio
-        Return listar(path.TrimEnd("/"c) & "/", WebRequestMethods.Ftp.ListDirectoryDetails).
-            Where(Function(l) Not l.StartsWith("d")).
-            Select(Function(l) l.Split(New Char() {" "c}, 9, StringSplitOptions.RemoveEmptyEntries).Last()).ToList()
+        Return listar(path, False)
     End Function
 
 End Class
