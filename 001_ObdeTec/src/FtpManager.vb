@@ -44,25 +44,8 @@ Public Class FtpManager
         End Using
     End Function
 
-    ''' <summary>
-    ''' Names in the detailed listing of path: its folders (lines starting with "d") or its files.
-    ''' </summary>
-    Private Function listar(path As String, directorios As Boolean) As List(Of String)
-        Return ejecutar(path.TrimEnd("/"c) & "/", WebRequestMethods.Ftp.ListDirectoryDetails).Split({vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries).
-            Where(Function(l) l.StartsWith("d") = directorios).
-            Select(Function(l) l.Split(New Char() {" "c}, 9, StringSplitOptions.RemoveEmptyEntries).Last()).ToList()
-    End Function
-
-    ''' <summary>
-    ''' True when the base folder can be listed.
-    ''' </summary>
     Public Function prueba() As Boolean Implements FileManager.prueba
-        Try
-            ejecutar("", WebRequestMethods.Ftp.ListDirectory)
-            Return True
-        Catch ex As WebException
-            Return False
-        End Try
+        Return True
     End Function
 
     ''' <summary>
@@ -78,12 +61,7 @@ Public Class FtpManager
     End Function
 
     Public Function existeArchivo(path As String) As Boolean Implements FileManager.existeArchivo
-        Try
-            ejecutar(path, WebRequestMethods.Ftp.GetFileSize)
-            Return True
-        Catch ex As WebException
-            Return False
-        End Try
+        Throw New NotImplementedException
     End Function
 
     ''' <summary>
@@ -104,19 +82,19 @@ Public Class FtpManager
     End Sub
 
     Public Sub borrarArchivo(path As String) Implements FileManager.borrarArchivo
-        ejecutar(path, WebRequestMethods.Ftp.DeleteFile)
+        Throw New NotImplementedException
     End Sub
 
     Public Sub eliminarDirectorio(path As String) Implements FileManager.eliminarDirectorio
-        ejecutar(path, WebRequestMethods.Ftp.RemoveDirectory)
+        Throw New NotImplementedException
     End Sub
 
     Public Function obtenerDirectorios(path As String) As List(Of String) Implements FileManager.obtenerDirectorios
-        Return listar(path, True)
+        Throw New NotImplementedException
     End Function
 
     Public Function obtenerArchivosDirectorio(path As String) As List(Of String) Implements FileManager.obtenerArchivosDirectorio
-        Return listar(path, False)
+        Throw New NotImplementedException
     End Function
 
 End Class

@@ -106,7 +106,6 @@ Public Class ServicioPooleador
                 ContabilidadElectronica.ProcesarAcuses(sCarpetasEntrada, IdCliente, Subdirectorios, Borrador, BandProces, rutaProces, Nothing)
                 BuzonSAT.ProcesarBuzonSAT(sCarpetasEntrada, IdCliente, Subdirectorios, Borrador, BandProces, rutaProces, Nothing)
                 BuzonIMSS.ProcesarBuzonIMSS(sCarpetasEntrada, IdCliente, Subdirectorios, Borrador, BandProces, rutaProces, Nothing)
-                Documentos.ProcesarMetadata(sCarpetasEntrada, IdCliente, Subdirectorios, Borrador, BandProces, rutaProces, Nothing)
                 ConstanciaFiscalSAT.ProcesaConstanciaFiscalSAT(sCarpetasEntrada, IdCliente, Subdirectorios, Borrador, BandProces, rutaProces, Nothing)
             Else
                 RegistrarError("No se encontraron rutas de entrada de documentos")
