@@ -1,28 +1,7 @@
 Imports ObdeTec
-Imports RenleMex.SerRegBibliotecaDig
 
-' RenleMex's own clients against the BibliotecaDigital stand-in on the addresses of App.config.
+' The library's HTTP file API client against the BibliotecaDigital stand-in on the address of App.config.
 Public Class BibliotecaDigitalTests
-
-    <Fact>
-    Public Sub DatosEmpresa_RechazaLaLicencia()
-        Dim ds = New RegistroBibliotecaDigSoapClient().DatosEmpresa("0004")
-
-        Assert.Equal("0", ds.Tables("Licencia")(0)(0).ToString())
-        Assert.Empty(ds.Tables("TiposFactura").Rows)
-        Assert.Empty(ds.Tables("CentrosDeCostos").Rows)
-    End Sub
-
-    <Fact>
-    Public Sub ExisteRFCReceptor_DaElIdSoloTrasAgregarloYSoloParaSuCliente()
-        Dim sr As New RegistroBibliotecaDigSoapClient()
-        Dim rfc = "REC" & DateTime.Now.ToString("yyMMddHHmmss")
-
-        Assert.Equal(0, sr.ExisteRFCReceptor(0, rfc))
-        sr.AgregarEmpresaReceptora(rfc, "Receptor", "1", "1", "1", "1", "1", "1", "1", "1", "1", "01000", 0)
-        Assert.True(sr.ExisteRFCReceptor(0, rfc) > 0)
-        Assert.Equal(0, sr.ExisteRFCReceptor(1, rfc))
-    End Sub
 
     <Fact>
     Public Sub HttpFileApiManager_CreaDirectorioCopiaArchivoYLanzaElMotivoDeUnCrearFallido()

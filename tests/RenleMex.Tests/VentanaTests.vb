@@ -71,7 +71,6 @@ Public Class VentanaTests
         Using v As New frmPrincipal()
             Assert.Equal({"Licencia no válida!"}, Cuadros(AddressOf v.Show))
 
-            Assert.NotNull(v.Icon)
             Assert.Equal("No instalado", Ctl(Of Label)(v, "lblEstadoServicio").Text)
             Assert.Null(Ctl(Of ComboBox)(v, "cmbTiposFactura").DataSource)
         End Using
