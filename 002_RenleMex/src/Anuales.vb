@@ -77,19 +77,17 @@ Public Class Anuales
                         Dim rutaRelativa As String = archivoPDFFirma.Replace(rutaEntrada, "").TrimStart("\", "/")
                         Console.WriteLine("Procesando: " & rutaRelativa)
 
-                        ' Text counts as success even if the web service rejected the file or the
-                        ' FTP upload failed. ExtraerTextoPDF logs those errors itself and still
-                        ' returns the text.
+                        ' ExtraerTextoPDF logs a rejection by the web service or a failed FTP
+                        ' upload itself and then returns "", so the file counts as an error.
                         Dim textoExtraido As String = ExtraerTextoPDF(archivoPDFFirma, IdEmpresa)
 
                         If Not String.IsNullOrEmpty(textoExtraido) Then
-                            archivosProcesados += 1
-
                             If bandProces = True Then
-                                ' The copy is skipped silently when the destination folder does
-                                ' not exist. An existing file with the same name is overwritten.
+                                ' The copy keeps the file's path below the input folder, whose
+                                ' folders are created. A copy from an earlier run is overwritten.
+                                Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(RutaProces, rutaRelativa)))
                                 If Directory.Exists(RutaProces) Then
-                                    File.Copy(archivoPDFFirma, RutaProces & "\" & Path.GetFileName(archivoPDFFirma), True)
+                                    File.Copy(archivoPDFFirma, Path.Combine(RutaProces, rutaRelativa), True)
                                 End If
                             End If
 
@@ -98,6 +96,7 @@ Public Class Anuales
                                 ' stays for the next run.
                                 File.Delete(archivoPDFFirma)
                             End If
+                            archivosProcesados += 1
                         Else
                             archivosSinProcesar += 1
                             Utilerias.RegistrarError("No se logro extraer el texto del PDF:" & Path.GetFileName(archivoPDFFirma))
@@ -105,8 +104,8 @@ Public Class Anuales
                     Catch ex As Exception
                         archivosSinProcesar += 1
                         If reportarProgreso IsNot Nothing Then
-                            ' The same progreso object is reused, so this error stays in Errores
-                            ' for every later report in the run.
+                            ' The same progreso object is reused; Errores is cleared after the
+                            ' file's progress report.
                             progreso.Errores = New String() {ex.Message}
                             reportarProgreso(progreso)
                         End If
@@ -119,6 +118,7 @@ Public Class Anuales
                         progreso.Archivos = archivosPDFFirma
                         progreso.TotalArchivos = archivosPDFFirma.Length
                         reportarProgreso(progreso)
+                        progreso.Errores = Array.Empty(Of String)()
                     End If
                 Next
             Next
@@ -136,8 +136,7 @@ Public Class Anuales
 
     ''' <summary>
     ''' Returns the text of all pages. Any failure after extraction (parsing, web service, FTP) is
-    ''' logged and swallowed, and the text is still returned. If the PDF cannot be read, "" is
-    ''' returned.
+    ''' logged and swallowed, and "" is returned, as when the PDF cannot be read.
     ''' </summary>
     Public Shared Function ExtraerTextoPDF(ByVal rutaArchivo As String, IdEmpresa As String) As String
         Dim texto As String = ""
@@ -145,10 +144,10 @@ Public Class Anuales
         Try
             Using reader As New PdfReader(rutaArchivo)
                 Using pdfDoc As New PdfDocument(reader)
-                    Dim strategy As ITextExtractionStrategy = New SimpleTextExtractionStrategy()
-
-                    ' iText page numbers start at 1.
+                    ' iText page numbers start at 1. A strategy keeps the text of every page it
+                    ' has read, so each page gets a new one.
                     For i As Integer = 1 To pdfDoc.GetNumberOfPages()
+                        Dim strategy As ITextExtractionStrategy = New SimpleTextExtractionStrategy()
                         Dim page As PdfPage = pdfDoc.GetPage(i)
                         Dim pageText As String = PdfTextExtractor.GetTextFromPage(page, strategy)
                         texto &= pageText & Environment.NewLine
@@ -168,6 +167,7 @@ Public Class Anuales
             ' and 3 letters or digits.
             Dim resultadorfc As Match = Regex.Match(input, "\b[A-Z]{3,4}[0-9]{6}[A-Z0-9]{3}\b")
             Dim rfc As String = resultadorfc.Value
+            If rfc = "" Then Throw New FormatException("No se encontró el RFC en el documento PDF")
 
             Dim resultadoejercicio As Match = Regex.Match(input, "(?<=Ejercicio: )\d{4}")
             Dim ejercicio As String = resultadoejercicio.Value
@@ -176,10 +176,9 @@ Public Class Anuales
             Dim resultadonumoper As Match = Regex.Match(input, "(?<=Número de operación: )\d{0,}")
             Dim numeroope As String = resultadonumoper.Value
 
-            ' The lookbehind applies only to the first alternative. The others match wherever they
-            ' first appear. "Del Ejercicio" is last so the longer phrases starting with it win at
-            ' the same position.
-            Dim resultadoperiododeclara As Match = Regex.Match(input, "(?<=Período de la declaración: )Del Ejercicio por Liquidación|Del Ejercicio por Terminación Anticipada|Última del ejercicio por liquidación|Liquidación por cambio de residencia|Del Ejercicio")
+            ' The lookbehind applies to every alternative. "Del Ejercicio" is last so the longer
+            ' phrases starting with it win at the same position.
+            Dim resultadoperiododeclara As Match = Regex.Match(input, "(?<=Período de la declaración: )(Del Ejercicio por Liquidación|Del Ejercicio por Terminación Anticipada|Última del ejercicio por liquidación|Liquidación por cambio de residencia|Del Ejercicio)")
             Dim peiodo As String = resultadoperiododeclara.Value
 
             Dim resultadofechavencimiento As Match = Regex.Match(input, "(?<=Vencimiento Obligación: )\d{1,2}/\d{1,2}/\d{4}")
@@ -192,9 +191,9 @@ Public Class Anuales
             Dim resultadolineadecaptura As Match = Regex.Match(input, "(?<=Línea de Captura: )[A-Za-z0-9\-\t\f\cK ]+")
             Dim lineadecaptura As String = resultadolineadecaptura.Value
 
-            ' Keeps an optional $ or sign and one separator, e.g. "Importe total a pagar: $12,345"
-            ' gives "$12,345".
-            Dim resultadoimportetotalapagar As Match = Regex.Match(input, "(?<=Importe total a pagar: )[\$+-]?(\d*\.?\,?)?\d+")
+            ' Keeps an optional $ or sign, the thousands groups and the cents, e.g. "Importe total
+            ' a pagar: $12,345.50" gives "$12,345.50".
+            Dim resultadoimportetotalapagar As Match = Regex.Match(input, "(?<=Importe total a pagar: )[\$+-]?\d+(,\d{3})*(\.\d+)?")
             Dim importetotalapagar As String = resultadoimportetotalapagar.Value
 
 
@@ -226,16 +225,16 @@ Public Class Anuales
                     concepto = resultConceptoDePAgo.Value
 
                     ' Falls back to "A cargo:" only when no "Impuesto a cargo:" appears anywhere.
-                    Dim resultadoImpuestoACargo As MatchCollection = Regex.Matches(input, "(?<=Impuesto a cargo:[\n\t\f\cK ]?)[+-]?(\d*\.?\,?)?\d+")
-                    If resultadoImpuestoACargo.Count <= 0 Then resultadoImpuestoACargo = Regex.Matches(input, "(?<=A cargo:[\n\t\f\cK ]?)[+-]?(\d*\.?\,?)?\d+")
+                    Dim resultadoImpuestoACargo As MatchCollection = Regex.Matches(input, "(?<=Impuesto a cargo:[\n\t\f\cK ]?)[+-]?\d+(,\d{3})*(\.\d+)?")
+                    If resultadoImpuestoACargo.Count <= 0 Then resultadoImpuestoACargo = Regex.Matches(input, "(?<=A cargo:[\n\t\f\cK ]?)[+-]?\d+(,\d{3})*(\.\d+)?")
                     ' The nth concept takes the nth amount match. With fewer amounts than
                     ' concepts, the indexer throws and nothing from this PDF is registered.
                     Impuesto = resultadoImpuestoACargo(counter - 1).Value
 
-                    Dim resultadocantidadacargo As MatchCollection = Regex.Matches(input, "(?<=Cantidad a cargo:[\n\t\f\cK ]?)[+-]?(\d*\.?\,?)?\d+")
+                    Dim resultadocantidadacargo As MatchCollection = Regex.Matches(input, "(?<=Cantidad a cargo:[\n\t\f\cK ]?)[+-]?\d+(,\d{3})*(\.\d+)?")
                     cantidadcargo = resultadocantidadacargo(counter - 1).Value
 
-                    Dim resultadocantidadapagar As MatchCollection = Regex.Matches(input, "(?<=Cantidad a pagar:[\n\t\f\cK ]?)[+-]?(\d*\.?\,?)?\d+")
+                    Dim resultadocantidadapagar As MatchCollection = Regex.Matches(input, "(?<=Cantidad a pagar:[\n\t\f\cK ]?)[+-]?\d+(,\d{3})*(\.\d+)?")
                     cantidadpagar = resultadocantidadapagar(counter - 1).Value
 
                     ' Stored as concept#tax#charged#payable. Concepts from "Concepto presentado"
@@ -280,9 +279,11 @@ Public Class Anuales
                 UtileriasDocumentos.copiarArchivoFTP(rutaArchivo, rfc & "/Anuales/" & nombrearch, IdEmpresa)
             Else
                 Utilerias.RegistrarError("No se logro insertar documento:" & Path.GetFileName(rutaArchivo) & result)
+                texto = ""
             End If
         Catch ex As Exception
             Utilerias.RegistrarError("Error al extraer texto del PDF de anuales:" & Path.GetFileName(rutaArchivo) & " " & ex.Message)
+            texto = ""
         End Try
         Return texto
     End Function

@@ -68,20 +68,20 @@ Public Class BuzonIMSS
                         ' Passing a single string selects the one-file overload below.
                         Dim exitoso As Boolean = ProcesarBuzonIMSS(archivoTXT, IdEmpresa)
                         If exitoso Then
-                            archivosProcesados += 1
-                            resultados.AppendLine("Estado: Procesado exitosamente")
-
                             If BandProces = True Then
-                                ' There is no check that RutaProces exists. A failed copy lands in
-                                ' the Catch and the file is counted as an error, though it was
-                                ' already registered and uploaded. The delete is skipped, so the
-                                ' file is picked up again next run.
-                                File.Copy(archivoTXT, RutaProces & "\" & Path.GetFileName(archivoTXT), True)
+                                ' The copy keeps the file's path below the input folder, whose
+                                ' folders are created. A copy that still fails lands in the Catch
+                                ' and the file is counted as an error only; the delete is skipped,
+                                ' so the file is picked up again next run.
+                                Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(RutaProces, rutaRelativa)))
+                                File.Copy(archivoTXT, Path.Combine(RutaProces, rutaRelativa), True)
                             End If
 
                             If Borrado = True Then
                                 File.Delete(archivoTXT)
                             End If
+                            archivosProcesados += 1
+                            resultados.AppendLine("Estado: Procesado exitosamente")
 
                         Else
                             archivosSinProcesar += 1
@@ -90,8 +90,6 @@ Public Class BuzonIMSS
                     Catch ex As Exception
                         archivosSinProcesar += 1
                         If reportarProgreso IsNot Nothing Then
-                            ' progreso is reused, so this error remains in Errores for later
-                            ' reports.
                             progreso.Errores = New String() {ex.Message}
                             reportarProgreso(progreso)
                         End If
@@ -105,6 +103,7 @@ Public Class BuzonIMSS
                         progreso.Archivos = archivosTXT
                         progreso.TotalArchivos = archivosTXT.Length
                         reportarProgreso(progreso)
+                        progreso.Errores = Array.Empty(Of String)()
                     End If
 
                     resultados.AppendLine("----------------------------------------")
@@ -142,8 +141,8 @@ Public Class BuzonIMSS
     ''' <param name="IdEmpresa">Identificador de la empresa para relacionar los documentos. Debe ser guardado en sharedPreferences</param>
     ''' <returns>True si el procesamiento fue exitoso, False en caso contrario</returns>
     Public Shared Function ProcesarBuzonIMSS(ByVal rutaArchivo As String, ByVal IdEmpresa As String) As Boolean
-        ' Becomes False only when an exception is thrown. A service result of 0 is only written to
-        ' the console and the file still counts as processed.
+        ' Becomes False when an exception is thrown or the service returns 0; the file is then
+        ' neither uploaded nor counted as processed.
         Dim exitoso As Boolean = True
 
         Try
@@ -173,14 +172,14 @@ Public Class BuzonIMSS
 
             If result = 0 Then
                 Console.WriteLine("Error al agregar Buzón IMSS")
+                Return False
             End If
 
             ' Registrar el proceso
             Dim nombreArchivo As String = Path.GetFileName(rutaArchivo)
             Utilerias.RegistrarEvento("TXT de Buzón IMSS procesado:" & nombreArchivo)
 
-            ' Uploaded under the RFC's BuzonIMSS folder after the service call, whatever its
-            ' result.
+            ' Uploaded under the RFC's BuzonIMSS folder once the service has stored the notices.
             UtileriasDocumentos.copiarArchivoFTP(rutaArchivo, notificaciones(0).Rfc & "/BuzonIMSS/" & nombreArchivo, IdEmpresa)
 
         Catch ex As Exception

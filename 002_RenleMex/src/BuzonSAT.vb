@@ -71,31 +71,31 @@ Public Class BuzonSAT
                         ' errors and returns False instead of throwing.
                         Dim Resp As Boolean = ProcesarBuzonSAT(archivoTXT, IdEmpresa)
                         If Resp Then
-                            archivosProcesados += 1
-                            resultado.AppendLine("Estado: Procesado exitosamente")
                             ' The copy runs before the delete, so the file survives in
-                            ' RutaProces when both flags are set. True overwrites a file of
-                            ' the same name there, so equal names from different subfolders
-                            ' replace each other.
+                            ' RutaProces when both flags are set. It keeps its path below the
+                            ' input folder, so equal names from different subfolders stay apart;
+                            ' True overwrites the copy of an earlier run.
                             If BandProces Then
-                                File.Copy(archivoTXT, RutaProces & "\" & Path.GetFileName(archivoTXT), True)
+                                Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(RutaProces, rutaRelativa)))
+                                File.Copy(archivoTXT, Path.Combine(RutaProces, rutaRelativa), True)
                             End If
                             ' Elimina el archivo fuente si es necesario
                             If Borrado Then
                                 File.Delete(archivoTXT)
                             End If
+                            archivosProcesados += 1
+                            resultado.AppendLine("Estado: Procesado exitosamente")
                         Else
                             archivosConError += 1
                             resultado.AppendLine("Estado: Error - No se extrajo contenido")
                         End If
                     Catch ex As Exception
                         ' Only copy, delete or report failures arrive here. Such a file was
-                        ' already registered and counted as processed, so it is counted twice,
-                        ' once as processed and once as an error.
+                        ' already registered, but it is counted only as an error.
                         archivosConError += 1
                         If reportarProgreso IsNot Nothing Then
-                            ' Errores is replaced, not appended. It stays set in later
-                            ' progress reports because the same object is reused.
+                            ' Errores is replaced, not appended, and cleared after the file's
+                            ' progress report.
                             progreso.Errores = {ex.Message}
                             reportarProgreso(progreso)
                         End If
@@ -109,6 +109,7 @@ Public Class BuzonSAT
                         progreso.Archivos = archivosTXT
                         progreso.TotalArchivos = archivosTXT.Length
                         reportarProgreso(progreso)
+                        progreso.Errores = Array.Empty(Of String)()
                     End If
 
                     resultado.AppendLine("----------------------------------------")
@@ -163,6 +164,7 @@ Public Class BuzonSAT
 
             If resp = 0 Then
                 Console.WriteLine("Error al agregar Buzón SAT")
+                Return False
             End If
 
             ' Registrar el evento de procesamiento
@@ -176,6 +178,7 @@ Public Class BuzonSAT
         Catch ex As Exception
             bBien = False
             Console.WriteLine("Error al extraer texto del TXT: " & ex.Message)
+            Utilerias.RegistrarError("Error al extraer texto del TXT: " & Path.GetFileName(rutaTxt) & " " & ex.Message)
         End Try
 
         Return bBien

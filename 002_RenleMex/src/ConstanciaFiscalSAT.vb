@@ -60,20 +60,17 @@ Public Class ConstanciaFiscalSAT
                             Dim rutaRelativa As String = archivo.Replace(rutaEntrada, "").TrimStart("\"c, "/"c)
                             Console.WriteLine("Procesando: " & rutaRelativa)
                             Dim res As String
-                            ' Success here means only that text came out of the PDF; the insert
-                            ' result inside ExtraerTextoPDF does not reach this point, so copy and
-                            ' delete run even when the insert was refused.
+                            ' ExtraerTextoPDF returns "" when the insert was refused or failed, so
+                            ' copy and delete run only for a registered file.
                             res = ExtraerTextoPDF(archivo, IdEmpresa)
                             If Not String.IsNullOrEmpty(res) Then
-                                nUnIf += 1
                                 If bandProces = True Then
-                                    ' When the backup folder is missing the copy is skipped
-                                    ' without a log entry, and the original can still be deleted
-                                    ' below.
+                                    ' The backup keeps the file's path below the input folder,
+                                    ' whose folders are created, so a same-named file from another
+                                    ' subfolder does not replace it.
+                                    IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(IO.Path.Combine(RutaProces, rutaRelativa)))
                                     If IO.Directory.Exists(RutaProces) Then
-                                        ' Overwrite is on, so a same-named file from another
-                                        ' subfolder replaces the earlier backup.
-                                        IO.File.Copy(archivo, RutaProces & "\" & IO.Path.GetFileName(archivo), True)
+                                        IO.File.Copy(archivo, IO.Path.Combine(RutaProces, rutaRelativa), True)
                                     End If
                                 End If
                                 ' Delete comes after the copy so that, with both flags set, the
@@ -81,6 +78,7 @@ Public Class ConstanciaFiscalSAT
                                 If borrado = True Then
                                     IO.File.Delete(archivo)
                                 End If
+                                nUnIf += 1
                             Else
                                 nUnEf += 1
                                 Utilerias.RegistrarError("No se logro extraer el texto del PDF:" & IO.Path.GetFileName(archivo))
@@ -96,13 +94,13 @@ Public Class ConstanciaFiscalSAT
                             Utilerias.RegistrarError("Ocurrio un error inesperado al procesar el PDF:" & IO.Path.GetFileName(archivo))
                         End Try
                         ' Progress is reported after every file, whether it worked or not; the
-                        ' same progress object is reused and Errores is not cleared, so it keeps
-                        ' the last error in later reports.
+                        ' same progress object is reused, so Errores is cleared after the report.
                         If reportarProgreso IsNot Nothing Then
                             progreso.RutaActual = archivo
                             progreso.Archivos = archivosPDF
                             progreso.TotalArchivos = archivosPDF.Length
                             reportarProgreso(progreso)
+                            progreso.Errores = Array.Empty(Of String)()
                         End If
                     Next
                 End If
@@ -126,17 +124,19 @@ Public Class ConstanciaFiscalSAT
     ''' <param name="rutaArchivo"></param>
     ''' <returns></returns>
     Public Shared Function ExtraerTextoPDF(rutaArchivo As String, IdEmpresa As String) As String
-        ' The text is filled before any parsing, so a failure after reading still returns it and
-        ' the caller counts the file as processed.
+        ' The text is filled before any parsing; a refused insert or a failure after reading
+        ' returns "", so the caller counts the file as an error.
         Dim texto As String = ""
         Try
             'Texto procesado del PDF.
             Using lector As New PdfReader(rutaArchivo)
                 Using documento As New PdfDocument(lector)
-                    Dim estrategia As ITextExtractionStrategy = New SimpleTextExtractionStrategy()
                     Dim paginas As Integer = documento.GetNumberOfPages()
 
                     For i As Integer = 1 To paginas
+                        ' A strategy keeps the text of every page it has read, so each page gets a
+                        ' new one.
+                        Dim estrategia As ITextExtractionStrategy = New SimpleTextExtractionStrategy()
                         Dim pagina As PdfPage = documento.GetPage(i)
                         Dim textoPagina As String = PdfTextExtractor.GetTextFromPage(pagina, estrategia)
                         ' Pages are joined with Environment.NewLine; the patterns below mostly
@@ -152,6 +152,7 @@ Public Class ConstanciaFiscalSAT
             Dim lugarFechaEmision As String = Regex.Match(cts, "(?<=Lugar y Fecha de Emisión(\r\n|\r|\n))[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+\n[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
             'RFC.
             Dim rfc As String = Regex.Match(cts, "\b[A-Z]{3,4}[0-9]{6}[A-Z0-9]{3}\b").Value
+            If rfc = "" Then Throw New FormatException("No se encontró el RFC en el documento PDF")
             '------Receptor------'
             Dim curp As String = ""
             ' Fields of the branch not taken stay empty so the service always receives every
@@ -162,8 +163,7 @@ Public Class ConstanciaFiscalSAT
             Dim denominacionRazonSocial As String = ""
             Dim regimenCapital As String = ""
             ' The RFC pattern gives 3 or 4 letters + 6 digits + 3 characters: 4+6+3 = 13 for an
-            ' individual, 3+6+3 = 12 for a legal entity. When no RFC is found the length is 0 and
-            ' the legal-entity branch runs.
+            ' individual, 3+6+3 = 12 for a legal entity.
             If rfc.Length = 13 Then
                 'Persona física.
                 curp = Regex.Match(cts, "(?<=CURP: )[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
@@ -185,40 +185,32 @@ Public Class ConstanciaFiscalSAT
             Dim nombreVialidad As String = Regex.Match(cts, "(?<=Nombre de Vialidad: )[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
             ' The character class allows spaces, so the match runs into the next label on the same
             ' line: "REFORMA Número Exterior" splits to "REFORMA " (untrimmed). When no "Número"
-            ' follows, the value is dropped, not kept.
+            ' follows, the value is kept as matched.
             Dim partes As String() = nombreVialidad.Split({"Número"}, StringSplitOptions.None)
             If partes.Length > 1 Then
                 nombreVialidad = partes(0)
-            Else
-                nombreVialidad = ""
             End If
             Dim numeroExterior As String = Regex.Match(cts, "(?<=Número Exterior: )[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
             Dim numeroInterior As String = Regex.Match(cts, "(?<=Número Interior: )[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
-            ' Same cut as above, at the following "Nombre de la Colonia" label; no label means an
-            ' empty value.
+            ' Same cut as above, at the following "Nombre de la Colonia" label; with no label the
+            ' value is kept.
             partes = numeroInterior.Split({"Nombre"}, StringSplitOptions.None)
             If partes.Length > 1 Then
                 numeroInterior = partes(0)
-            Else
-                numeroInterior = ""
             End If
             Dim nombreColonia As String = Regex.Match(cts, "(?<=Nombre de la Colonia: )[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
             Dim localidad As String = Regex.Match(cts, "(?<=Nombre de la Localidad: )[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
-            ' Cut at the following "Nombre del Municipio" label; no label means an empty value.
+            ' Cut at the following "Nombre del Municipio" label; with no label the value is kept.
             partes = localidad.Split({"Nombre"}, StringSplitOptions.None)
             If partes.Length > 1 Then
                 localidad = partes(0)
-            Else
-                localidad = ""
             End If
             Dim municipio As String = Regex.Match(cts, "(?<=Nombre del Municipio o Demarcación Territorial: )[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
             Dim entidadFederativa As String = Regex.Match(cts, "(?<=Nombre de la Entidad Federativa: )[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
-            ' Cut at the following "Entre Calle" label; no label means an empty value.
+            ' Cut at the following "Entre Calle" label; with no label the value is kept.
             partes = entidadFederativa.Split({"Entre"}, StringSplitOptions.None)
             If partes.Length > 1 Then
                 entidadFederativa = partes(0)
-            Else
-                entidadFederativa = ""
             End If
             Dim entreCalle As String = Regex.Match(cts, "(?<=Entre Calle: )[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
             Dim yCalle As String = Regex.Match(cts, "(?<=Y Calle: )[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
@@ -260,19 +252,20 @@ Public Class ConstanciaFiscalSAT
                     'Copiamos al servidor FTP registrado.
                     Dim archivoHTPP As String
                     archivoHTPP = IO.Path.GetFileName(rutaArchivo)
-                    ' Remote path is "{rfc}/constancia_fiscal/{file name}"; an empty RFC makes it
-                    ' start with "/".
+                    ' Remote path is "{rfc}/constancia_fiscal/{file name}".
                     UtileriasDocumentos.copiarArchivoFTP(rutaArchivo, rfc & "/constancia_fiscal/" & archivoHTPP, CInt(IdEmpresa))
                 Else
                     Utilerias.RegistrarError("No se logro insertar documento:" & IO.Path.GetFileName(rutaArchivo) & CStr(respuesta))
+                    texto = ""
                 End If
             Else
                 Utilerias.RegistrarError("No se logro insertar documento:" & IO.Path.GetFileName(rutaArchivo) & CStr(respuesta))
+                texto = ""
             End If
         Catch ex As Exception
-            ' Errors are logged and swallowed; the caller gets whatever text was read before the
-            ' failure.
+            ' Errors are logged and swallowed; the caller gets "".
             Utilerias.RegistrarError("Error al extraer texto del PDF de constancia fiscal:" & IO.Path.GetFileName(rutaArchivo) & " " & ex.Message)
+            texto = ""
         End Try
         Return texto
     End Function

@@ -69,19 +69,19 @@ Public Class ContabilidadElectronica
 
                         resultado.AppendLine("Archivo: " & rutaRelativa)
                         resultado.AppendLine("Ruta completa: " & archivo)
-                        ' A non-empty text counts as success whatever the web service answered.
+                        ' A non-empty text counts as success; ProcesarAcuse returns "" when the
+                        ' web service refuses the acknowledgement or a later step fails.
                         Dim contenido As String = ContabilidadElectronica.ProcesarAcuse(archivo, IdEmpresa)
 
                         If Not String.IsNullOrEmpty(contenido) Then
-                            archivosProcesados += 1
-                            resultado.AppendLine("Estado: Procesado exitosamente")
-
                             ' Realizar respaldo
                             If BandProces = True Then
-                                ' There is no check that the folder exists; if it is missing the
-                                ' copy throws, the file counts as an error and is not deleted,
-                                ' though it was already registered and uploaded.
-                                IO.File.Copy(archivo, RutaProces & "\" & IO.Path.GetFileName(archivo), True)
+                                ' The copy keeps the file's path below the input folder, whose
+                                ' folders are created. If the copy still throws, the file counts
+                                ' only as an error and is not deleted, though it was already
+                                ' registered and uploaded.
+                                IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(IO.Path.Combine(RutaProces, rutaRelativa)))
+                                IO.File.Copy(archivo, IO.Path.Combine(RutaProces, rutaRelativa), True)
                             End If
 
 
@@ -91,6 +91,8 @@ Public Class ContabilidadElectronica
                                 ' on.
                                 IO.File.Delete(archivo)
                             End If
+                            archivosProcesados += 1
+                            resultado.AppendLine("Estado: Procesado exitosamente")
                         Else
                             archivosConError += 1
                             resultado.AppendLine("Estado: Error - No se extrajo contenido")
@@ -105,13 +107,14 @@ Public Class ContabilidadElectronica
                         resultado.AppendLine("Estado: Error al procesar el archivo - " & ex.Message)
                     End Try
 
-                    ' Progress is reported after every file; Errores keeps the last message
-                    ' because the object is reused.
+                    ' Progress is reported after every file; Errores is then cleared, because the
+                    ' object is reused.
                     If reportarProgreso IsNot Nothing Then
                         progreso.RutaActual = archivo
                         progreso.Archivos = archivosPDF
                         progreso.TotalArchivos = archivosPDF.Length
                         reportarProgreso(progreso)
+                        progreso.Errores = Array.Empty(Of String)()
                     End If
 
                     resultado.AppendLine("----------------------------------------")
@@ -142,17 +145,20 @@ Public Class ContabilidadElectronica
     ''' <param name="rutaArchivo">Ruta del archivo PDF del acuse de contabilidad electrónica</param>
     ''' <returns>Texto extraído del PDF</returns>
     Public Shared Function ProcesarAcuse(rutaArchivo As String, IdEmpresa As String) As String
-        ' Returns the full PDF text, or an empty string if the file could not be read.
+        ' Returns the full PDF text, or an empty string if the file could not be read or the
+        ' acknowledgement was not registered and uploaded.
         Dim texto As String = ""
 
         Try
             'Texto procesado del PDF.
             Using reader As New PdfReader(rutaArchivo)
                 Using pdfDoc As New PdfDocument(reader)
-                    Dim textExtractor As ITextExtractionStrategy = New SimpleTextExtractionStrategy()
                     Dim numberOfPages As Integer = pdfDoc.GetNumberOfPages()
 
+                    ' A strategy keeps the text of every page it has read, so each page gets a new
+                    ' one.
                     For i As Integer = 1 To numberOfPages
+                        Dim textExtractor As ITextExtractionStrategy = New SimpleTextExtractionStrategy()
                         Dim page As PdfPage = pdfDoc.GetPage(i)
                         Dim pageText As String = PdfTextExtractor.GetTextFromPage(page, textExtractor)
                         texto = texto & pageText & Environment.NewLine
@@ -189,6 +195,7 @@ Public Class ContabilidadElectronica
             End If
             ' Extraer RFC del contribuyente
             Dim rfc As String = Regex.Match(texto, "RFC del Contribuyente:\s*([A-Z0-9]+)", options).Groups(1).Value.Trim()
+            If rfc = "" Then Throw New FormatException("No se encontró el RFC en el documento PDF")
             ' Extraer periodo(s)
             Dim periodo As String = Regex.Match(texto, "Periodo:\s*([0-9\s-]+)", options).Groups(1).Value.Trim()
             ' The earlier "Periodo:" pattern needs the colon right after the word, so it cannot
@@ -222,7 +229,9 @@ Public Class ContabilidadElectronica
                 cadenaOriginalSAT = Regex.Match(texto, "digital del SAT:\s*([^\r\n]+(?:[\r\n]+[^\r\n]+)*?)(?=\s*Sello del SAT:)", options).Groups(1).Value.Trim()
             End If
             ' Extraer sello digital del SAT - capturando el texto completo incluso con saltos de línea
-            Dim patronSelloSAT As String = "Sello del SAT:\s*([A-Za-z0-9+/=\s\r\n]+?)(?=(?:$|\r\n\r\n))"
+            ' hasta el final del texto (\Z, no el fin de cada línea), una línea en blanco o una
+            ' línea con caracteres que no son del sello.
+            Dim patronSelloSAT As String = "Sello del SAT:\s*([A-Za-z0-9+/=\s\r\n]+?)(?=(?:\Z|\r\n\r\n|\r?\n[^\r\n]*[^A-Za-z0-9+/=\s]))"
             ' Whitespace inside the capture is stripped on the next line so the seal is sent as
             ' one unbroken Base64 string.
             Dim selloSAT As String = Regex.Match(texto, patronSelloSAT, options).Groups(1).Value.Trim()
@@ -250,6 +259,7 @@ Public Class ContabilidadElectronica
                 UtileriasDocumentos.copiarArchivoFTP(rutaArchivo, rfc & "/ContabilidadElectronica/" & archivoHTPP, CInt(IdEmpresa))
             Else
                 Utilerias.RegistrarError("No se logró procesar el PDF de Contabilidad Electrónica: " & IO.Path.GetFileName(rutaArchivo))
+                texto = ""
             End If
 
             ' También mantener la impresión en consola para revisar
@@ -272,9 +282,10 @@ Public Class ContabilidadElectronica
             Console.WriteLine("Sello del SAT: " & selloSAT)
 
         Catch ex As Exception
-            ' Errors only reach the console, not the error log; the text already read is still
-            ' returned, so the caller counts the file as processed.
+            ' Errors only reach the console, not the error log; "" is returned, so the caller
+            ' counts the file as an error.
             Console.WriteLine("Error al extraer texto del PDF: " & ex.Message)
+            texto = ""
         End Try
 
         Return texto

@@ -59,23 +59,24 @@ Public Class DIOT
                         sb.AppendLine("Archivo: " & rutaRelativa)
                         sb.AppendLine("Ruta completa: " & archivo)
 
-                        ' As with DyP, any non-empty extracted text counts as success, whatever
-                        ' the registration outcome.
+                        ' As with DyP, a non-empty text counts as success; ProcesarDIOT returns
+                        ' "" when the registration or upload fails.
                         Dim resultado As String = ProcesarDIOT(archivo, IdEmpresa)
 
                         If Not String.IsNullOrEmpty(resultado) Then
-                            Confirmado += 1
-                            sb.AppendLine("Estado: Procesado exitosamente")
                             If BandProces Then
-                                ' RutaProces is not checked here. A copy failure reaches the Catch
-                                ' after Confirmado was incremented, so the file counts in both
-                                ' totals and is not deleted.
-                                File.Copy(archivo, RutaProces & "\" & Path.GetFileName(archivo), True)
+                                ' The copy keeps the file's path below the input folder. A copy
+                                ' failure reaches the Catch, so the file counts only as an error
+                                ' and is not deleted.
+                                Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(RutaProces, rutaRelativa)))
+                                File.Copy(archivo, Path.Combine(RutaProces, rutaRelativa), True)
                             End If
                             If Borrado Then
                                 ' The delete runs only after the copy has succeeded.
                                 File.Delete(archivo)
                             End If
+                            Confirmado += 1
+                            sb.AppendLine("Estado: Procesado exitosamente")
                         Else
                             NoConfirmado += 1
                             sb.AppendLine("Estado: Error - No se extrajo contenido")
@@ -95,6 +96,7 @@ Public Class DIOT
                         progreso.Archivos = archivosXML
                         progreso.TotalArchivos = archivosXML.Length
                         reportarProgreso(progreso)
+                        progreso.Errores = Array.Empty(Of String)()
                     End If
                     sb.AppendLine("----------------------------------------")
                 Next
@@ -120,16 +122,17 @@ Public Class DIOT
     ''' Funcion que extrae datos de los archivos PDF de DIOT
     ''' </summary>
     Public Shared Function ProcesarDIOT(rutaArchivo As String, ByVal IdEmpresa As String) As String
-        ' Returns the extracted text even when registration or upload fails. Those failures go
-        ' only to the console.
+        ' Returns the extracted text, or "" when reading, registration or upload fails. Those
+        ' failures go only to the console.
         Dim strTexto As String = ""
         Try
             Using reader As New PdfReader(rutaArchivo)
                 Using pdfDoc As New PdfDocument(reader)
-                    Dim strategy As ITextExtractionStrategy = New SimpleTextExtractionStrategy()
-
                     ' Iteramos por todas las páginas del documento
                     For pageNum As Integer = 1 To pdfDoc.GetNumberOfPages()
+                        ' A strategy keeps the text of every page it has read, so each page gets a
+                        ' new one.
+                        Dim strategy As ITextExtractionStrategy = New SimpleTextExtractionStrategy()
                         ' Extraemos el texto de cada página
                         Dim page As PdfPage = pdfDoc.GetPage(pageNum)
                         Dim pageText As String = PdfTextExtractor.GetTextFromPage(page, strategy)
@@ -140,6 +143,7 @@ Public Class DIOT
 
             Dim textoPDF As String = strTexto.ToString()
             Dim rfc As String = Regex.Match(textoPDF, "\b[A-Z]{3,4}[0-9]{6}[A-Z0-9]{3}\b").Value
+            If rfc = "" Then Throw New FormatException("No se encontró el RFC en el documento PDF")
             ' The lazy match must reach a line break, so a name line holding any digit or
             ' punctuation gives an empty value.
             Dim denominacion As String = Regex.Match(textoPDF, "(?<=Denominación o razón social:\s)[A-ZÁÉÍÓÚÑa-záéíóúñ ]+?(?=\r|\n)").Value.Trim()
@@ -155,14 +159,15 @@ Public Class DIOT
 
             Dim idEmpresaFolder = sr.ExisteRFCReceptor(CInt(IdEmpresa), rfc)
             Dim DIOT As New wsDIOT.DIOT
-            ' DateTime.Parse uses the current culture and throws when no date was found. The
-            ' exception is caught below, so nothing is registered or uploaded.
+            ' The PDF writes the date day first, whatever the machine's culture. ParseExact throws
+            ' when no date was found; the exception is caught below, so nothing is registered or
+            ' uploaded.
             Dim result = DIOT.AgregarDIOT(0, rfc, denominacion, tipoDeclaracion, periodicidad, ejercicio, periodoDeclaracion,
-                DateTime.Parse(fechaPresentacion), numeroOperacion, tipoComplementaria, idEmpresaFolder, Path.GetFileName(rutaArchivo))
-            ' A zero result is only written to the console. The event log entry and the upload
-            ' below still run.
+                DateTime.ParseExact(fechaPresentacion, "dd/MM/yyyy HH:mm", Globalization.CultureInfo.InvariantCulture), numeroOperacion, tipoComplementaria, idEmpresaFolder, Path.GetFileName(rutaArchivo))
+            ' A zero result means nothing was added: the file is neither logged nor uploaded.
             If result = 0 Then
                 Console.WriteLine("Error al agregar DIOT")
+                Return ""
             End If
             Dim fileName As String = Path.GetFileName(rutaArchivo)
             Utilerias.RegistrarEvento("PDF de DIOT procesado:" & fileName)
@@ -180,6 +185,7 @@ Public Class DIOT
         Catch ex As Exception
             ' This error is written only to the console, not to the error log.
             Console.WriteLine("Error al extraer texto del PDF: " & ex.Message)
+            strTexto = ""
         End Try
         Return strTexto
     End Function

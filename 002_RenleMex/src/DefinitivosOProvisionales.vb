@@ -19,8 +19,8 @@ Public Class DefinitivosOProvisionales
     ''' Funcion que procesa archivos de DyP
     ''' </summary>
     Public Shared Function ProcesaDyP(rutasEntrada() As String, ByVal IdEmpresa As String, ByVal ProcesarSubdirectorios As Boolean, ByVal borrado As Boolean, ByVal bandProcess As Boolean, ByVal rutaProces As String, Optional reportarProgreso As Action(Of ProgresoProcesamiento) = Nothing) As String
-        ' The counters run across all folders. The method returns as soon as any folder ends with
-        ' failures, so later folders are not read.
+        ' The counters run across all folders. Once every folder is read, any failure turns the
+        ' result into the two totals.
         Dim Confirmado As Integer = 0
         Dim NoConfirmado As Integer = 0
         Dim progreso As New ProgresoProcesamiento()
@@ -54,18 +54,18 @@ Public Class DefinitivosOProvisionales
 
                         Dim rutaRelativa As String = archivo.Replace(rutaEntrada, "").TrimStart("\"c, "/"c)
                         Console.WriteLine("Procesando: " & rutaRelativa)
-                        ' A file counts as a success when its text was read. Registration and
-                        ' upload failures are logged inside and still return the text, so the file
-                        ' is copied and may be deleted.
+                        ' A file counts as a success when its text was read and registered.
+                        ' Registration and upload failures are logged inside and return "", so
+                        ' the file stays in place.
                         Dim result As String = ExtraerTextoPDF(archivo, IdEmpresa)
 
                         If Not String.IsNullOrEmpty(result) Then
-                            Confirmado += 1
                             If bandProcess Then
-                                ' The copy is skipped without notice when the target folder is
-                                ' missing. An existing copy is overwritten.
+                                ' The copy keeps the file's path below the input folder, whose
+                                ' folders are created. An existing copy is overwritten.
+                                Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(rutaProces, rutaRelativa)))
                                 If Directory.Exists(rutaProces) Then
-                                    File.Copy(archivo, rutaProces & "\" & Path.GetFileName(archivo), True)
+                                    File.Copy(archivo, Path.Combine(rutaProces, rutaRelativa), True)
                                 End If
                             End If
                             ' The delete runs after the copy, so the original is copied before it
@@ -73,6 +73,7 @@ Public Class DefinitivosOProvisionales
                             If borrado Then
                                 File.Delete(archivo)
                             End If
+                            Confirmado += 1
                         Else
                             NoConfirmado += 1
                             Utilerias.RegistrarError("No se logro extraer el texto del PDF:" & System.IO.Path.GetFileName(archivo))
@@ -87,19 +88,20 @@ Public Class DefinitivosOProvisionales
                         End If
                         Utilerias.RegistrarError("Ocurrio un error inesperado al procesar el PDF:" & System.IO.Path.GetFileName(archivo))
                     End Try
-                    ' Errores is never cleared, so later reports still carry the last error
-                    ' message.
+                    ' Errores is cleared after this report, so the next file's reports do not
+                    ' carry the last error message.
                     If reportarProgreso IsNot Nothing Then
                         progreso.RutaActual = archivo
                         progreso.Archivos = archivosXML
                         progreso.TotalArchivos = archivosXML.Length
                         reportarProgreso(progreso)
+                        progreso.Errores = Array.Empty(Of String)()
                     End If
                 Next
-                If NoConfirmado > 0 Then
-                    Return "Archivos procesados con éxito: " & Confirmado & ". Archivos procesados con errores: " & NoConfirmado
-                End If
             Next
+            If NoConfirmado > 0 Then
+                Return "Archivos procesados con éxito: " & Confirmado & ". Archivos procesados con errores: " & NoConfirmado
+            End If
             Return "Todos los archivos procesados con éxito"
         Catch ex As Exception
             Utilerias.RegistrarError("Error general al procesar los PDF de anuales:" & ex.Message)
@@ -112,8 +114,8 @@ Public Class DefinitivosOProvisionales
     End Function
 
     ''' <summary>
-    ''' Returns the text of all pages. Registration results do not change the return value. Any
-    ''' exception is caught and the text gathered so far is returned.
+    ''' Returns the text of all pages, or "" when the registration is refused or any exception is
+    ''' caught.
     ''' </summary>
     Public Shared Function ExtraerTextoPDF(rutaArchivo As String, ByVal IdEmpresa As String) As String
         Dim strTexto As String = ""
@@ -121,10 +123,11 @@ Public Class DefinitivosOProvisionales
 
             Using reader As New PdfReader(rutaArchivo)
                 Using pdfDoc As New PdfDocument(reader)
-                    Dim strategy As ITextExtractionStrategy = New SimpleTextExtractionStrategy()
-
                     ' Iteramos por todas las páginas del documento
                     For pageNum As Integer = 1 To pdfDoc.GetNumberOfPages()
+                        ' A strategy keeps the text of every page it has read, so each page gets a
+                        ' new one.
+                        Dim strategy As ITextExtractionStrategy = New SimpleTextExtractionStrategy()
                         ' Extraemos el texto de cada página
                         Dim page As PdfPage = pdfDoc.GetPage(pageNum)
                         Dim pageText As String = PdfTextExtractor.GetTextFromPage(page, strategy)
@@ -144,6 +147,7 @@ Public Class DefinitivosOProvisionales
             ' Takes the first token shaped like an RFC anywhere in the text: three or four
             ' capitals, six digits and three alphanumerics.
             Dim RFC As String = Regex.Match(textoPDF, "\b[A-Z]{3,4}[0-9]{6}[A-Z0-9]{3}\b").Value
+            If RFC = "" Then Throw New FormatException("No se encontró el RFC en el documento PDF")
             Dim Ejercicio As String = Regex.Match(textoPDF, "(?<=Ejercicio: )\d{4}").Value
             Dim NumOperacion As String = Regex.Match(textoPDF, "(?<=Número de operación: )\d{0,}").Value
             Dim Periodo As String = Regex.Match(textoPDF, "(?<=Período de la declaración: )[A-Za-z\-\t\f\cK]+").Value
@@ -151,17 +155,17 @@ Public Class DefinitivosOProvisionales
             ' The first of the two words found anywhere in the text decides the type.
             Dim TipoDeclaracion As String = Regex.Match(textoPDF, "Normal|Complementaria").Value
             Dim MedioPresentacion As String = Regex.Match(textoPDF, "(?<=Captura:\s)[A-Za-z0-9\-\t\f\cK ]+").Value
-            ' The amount must begin with $, + or -. The $ is removed below, so "$5230" becomes
-            ' "5230".
-            Dim ImporteTotalAPagar As String = Regex.Match(textoPDF, "(?<=Importe total a pagar: )[\$+-](\d*\.?\,?)?\d+").Value
+            ' The amount must begin with $, + or -, and keeps its thousands groups and cents. The
+            ' $ is removed below, so "$5,230.50" becomes "5,230.50".
+            Dim ImporteTotalAPagar As String = Regex.Match(textoPDF, "(?<=Importe total a pagar: )[\$+-]\d+(,\d{3})*(\.\d+)?").Value
             Dim VigenteHasta As String = Regex.Match(textoPDF, "(?<=Vigente hasta: )\d{1,2}\/\d{1,2}\/\d{4}").Value
             Dim NumOperacionAnterior As String = ""
             If TipoDeclaracion Like "Complementaria" Then
                 ' Takes the first parenthesised text in the document, with the parentheses kept.
                 NumOperacionAnterior = Regex.Match(textoPDF, "\(([^\)]+)\)").Value
             End If
-            ' The first date-time anywhere is taken. If there is none, CDate below throws and the
-            ' file is not registered.
+            ' The first date-time anywhere is taken. If there is none, ParseExact below throws and
+            ' the file is not registered.
             Dim fechaPresentacion As String = Regex.Match(textoPDF, "\d{1,2}/\d{1,2}/\d{4} \d{2}:\d{2}").Value
             Dim regimen As String = Regex.Match(textoPDF, "Mensual|Trimestral|Semestral").Value
             Dim tipoImpuesto As String = ""
@@ -181,12 +185,12 @@ Public Class DefinitivosOProvisionales
                         ' The i-th concept is paired with the i-th occurrence of each amount
                         ' label. Fewer labels than concepts throws and aborts the file. "A cargo:"
                         ' is case-sensitive, so it does not match "Cantidad a cargo:".
-                        impuestoaCargo = Regex.Matches(textoPDF, "(?<=Impuesto a cargo:[\n\t\f\cK ]?)[+-]?(\d*\.?\,?)?\d+")(i - 1).Value
+                        impuestoaCargo = Regex.Matches(textoPDF, "(?<=Impuesto a cargo:[\n\t\f\cK ]?)[+-]?\d+(,\d{3})*(\.\d+)?")(i - 1).Value
                     Else
-                        impuestoaCargo = Regex.Matches(textoPDF, "(?<=A cargo:[\n\t\f\cK ]?)[+-]?(\d*\.?\,?)?\d+")(i - 1).Value
+                        impuestoaCargo = Regex.Matches(textoPDF, "(?<=A cargo:[\n\t\f\cK ]?)[+-]?\d+(,\d{3})*(\.\d+)?")(i - 1).Value
                     End If
-                    cantidadaCargo = Regex.Matches(textoPDF, "(?<=Cantidad a cargo:[\n\t\f\cK ]?)[+-]?(\d*\.?\,?)?\d+")(i - 1).Value
-                    cantidadaPagar = Regex.Matches(textoPDF, "(?<=Cantidad a pagar:[\n\t\f\cK ]?)[+-]?(\d*\.?\,?)?\d+")(i - 1).Value
+                    cantidadaCargo = Regex.Matches(textoPDF, "(?<=Cantidad a cargo:[\n\t\f\cK ]?)[+-]?\d+(,\d{3})*(\.\d+)?")(i - 1).Value
+                    cantidadaPagar = Regex.Matches(textoPDF, "(?<=Cantidad a pagar:[\n\t\f\cK ]?)[+-]?\d+(,\d{3})*(\.\d+)?")(i - 1).Value
                     ' Each entry has the form concept#tax#charged#payable, for example
                     ' "ISR#1500#1500#1500".
                     conceptos.Add(tipoConcepto & "#" & impuestoaCargo & "#" & cantidadaCargo & "#" & cantidadaPagar)
@@ -199,10 +203,10 @@ Public Class DefinitivosOProvisionales
                 ImporteTotalAPagar = ImporteTotalAPagar.Split("$"c)(1)
             End If
 
-            ' Default dates are written with the current culture so that CDate reads them back
-            ' under the same culture.
-            If VencimientoObligacion Like "" Then VencimientoObligacion = New Date(1900, 1, 1).ToString("d")
-            If VigenteHasta Like "" Then VigenteHasta = New Date(1900, 1, 1).ToString("d")
+            ' The PDF writes dates day first, whatever the machine's culture, and the defaults are
+            ' written the same way.
+            If VencimientoObligacion Like "" Then VencimientoObligacion = "1/1/1900"
+            If VigenteHasta Like "" Then VigenteHasta = "1/1/1900"
             If ImporteTotalAPagar Like "" Then ImporteTotalAPagar = "0"
 
             Dim idEmpresaFolder = sr.ExisteRFCReceptor(CInt(IdEmpresa), RFC)
@@ -211,7 +215,7 @@ Public Class DefinitivosOProvisionales
             Dim DefinitivoYProvisional As New wsDyPDefOProv.DyPDefOProv()
 
             Dim result = DefinitivoYProvisional.AgregarDefinitivoYProvisional(RFC, strDenominacion, idEmpresaFolder, Ejercicio, regimen, NumOperacionAnterior, Periodo, NumOperacion,
-                                                                              TipoDeclaracion, CDate(fechaPresentacion), CDate(VencimientoObligacion), MedioPresentacion, CDec(ImporteTotalAPagar), CDate(VigenteHasta), conceptos.ToArray, IO.Path.GetFileName(rutaArchivo))
+                                                                              TipoDeclaracion, Date.ParseExact(fechaPresentacion, "d/M/yyyy HH:mm", Globalization.CultureInfo.InvariantCulture), Date.ParseExact(VencimientoObligacion, "d/M/yyyy", Globalization.CultureInfo.InvariantCulture), MedioPresentacion, CDec(ImporteTotalAPagar), Date.ParseExact(VigenteHasta, "d/M/yyyy", Globalization.CultureInfo.InvariantCulture), conceptos.ToArray, IO.Path.GetFileName(rutaArchivo))
             Dim intResult As Integer
             ' Only a reply that parses as an integer counts as inserted. Any other reply is
             ' appended to the error log.
@@ -221,9 +225,11 @@ Public Class DefinitivosOProvisionales
                 UtileriasDocumentos.copiarArchivoFTP(rutaArchivo, RFC & "/DefinitivosOProvisionales/" & fileName, CInt(IdEmpresa))
             Else
                 Utilerias.RegistrarError("No se logro insertar documento:" & IO.Path.GetFileName(rutaArchivo) & result)
+                strTexto = ""
             End If
         Catch ex As Exception
             Utilerias.RegistrarError("Error al extraer texto del PDF:" & IO.Path.GetFileName(rutaArchivo) & " " & ex.Message)
+            strTexto = ""
         End Try
         Return strTexto
     End Function

@@ -122,10 +122,10 @@ Public Class Documentos
             reportarProgreso(ProgresoProc)
         End If
 
-        ' The Catch is outside the loop. An exception from one file, such as a damaged XML
-        ' rethrown by AgregarXMLV33, ends processing of the remaining files in this folder.
-        Try
-            For i = 0 To j
+        ' The Catch is inside the loop. An exception from one file, such as a damaged XML
+        ' rethrown by AgregarXMLV33, is reported and the remaining files in this folder go on.
+        For i = 0 To j
+            Try
                 objFile = New FileInfo(files(i))
 
                 Dim nombreXML As String = Path.GetFileNameWithoutExtension(files(i))
@@ -168,14 +168,14 @@ Public Class Documentos
                         reportarProgreso(ProgresoProc)
                     End If
                 End If
-            Next
-        Catch ex As Exception
-            If reportarProgreso IsNot Nothing Then
-                ' files(i) is the file that was current when the exception was raised.
-                ProgresoProc.Errores = {"Error: " & ex.ToString() & " " & files(i)}
-                reportarProgreso(ProgresoProc)
-            End If
-        End Try
+            Catch ex As Exception
+                If reportarProgreso IsNot Nothing Then
+                    ' files(i) is the file that was current when the exception was raised.
+                    ProgresoProc.Errores = {"Error: " & ex.ToString() & " " & files(i)}
+                    reportarProgreso(ProgresoProc)
+                End If
+            End Try
+        Next
     End Sub
 
     ''' <summary>
@@ -465,8 +465,12 @@ Public Class Documentos
 
         RegimenFiscalProveedor = ""
 
+        ' Version 3.2 writes the regime as an Emisor/RegimenFiscal element, later versions as the
+        ' Emisor's RegimenFiscal attribute.
         If (RegimenFiscalNode IsNot Nothing) Then
             RegimenFiscalProveedor = If(RegimenFiscalNode.Attributes("Regimen") Is Nothing, "", RegimenFiscalNode.Attributes("Regimen").Value)
+        Else
+            RegimenFiscalProveedor = Trim(LeerDatoXml("Emisor", "RegimenFiscal", tFilesXML(j)))
         End If
 
         If (ExisteComprobante) Then
@@ -533,9 +537,9 @@ Public Class Documentos
             IdReceptor = sr.ExisteRFCReceptor(IdEmpresa, rfcReceptor)
         End If
 
-        ' Steps run in this order: upload, optional local copy, optional delete of the originals,
-        ' then registration with the service. With Borrado set, an exception from
-        ' AgregarFacturaConImpuestos arrives after the source files are already deleted.
+        ' Steps run in this order: upload, optional local copy, registration with the service,
+        ' then the optional delete of the originals. An exception from AgregarFacturaConImpuestos
+        ' leaves the source files in place.
         If ExistePDF Then
             Try
                 If IdReceptor > 0 Then
@@ -562,13 +566,13 @@ Public Class Documentos
                         File.Copy(tFilesPDF(posPDF), RutaProces & "\" & rfcReceptor & "\" & rfcEmisor & "\" & Path.GetFileName(tFilesPDF(posPDF)), True)
                     End If
 
+                    Dim resAgregarfactura As Integer
+                    resAgregarfactura = sr.AgregarFacturaConImpuestos(Folio, IdEmpresa, FechaFac, SubTotal, Total, NoAprobacion, AnoAprobacion, NoCertificado, rfcEmisor, IdReceptor, "Biblioteca/" & rutaFTP1, "Biblioteca/" & rutaFTP2, IdTipoFactura, IdCentroCostos, NoSerie, TotalIVATrasladado, TotalIVARetenido, ISRRetenido, Moneda, TotalImpuestoRetenido, TotalImpuestoRetenidos, TotalImpuestoTrasladado, ListaConceptos.ToArray(), MetodoPago, NumCtaPago, RegimenFiscalProveedor, TipoDeComprobante)
+
                     If Borrado Then
                         objFile.Delete()
                         File.Delete(tFilesPDF(posPDF))
                     End If
-
-                    Dim resAgregarfactura As Integer
-                    resAgregarfactura = sr.AgregarFacturaConImpuestos(Folio, IdEmpresa, FechaFac, SubTotal, Total, NoAprobacion, AnoAprobacion, NoCertificado, rfcEmisor, IdReceptor, "Biblioteca/" & rutaFTP1, "Biblioteca/" & rutaFTP2, IdTipoFactura, IdCentroCostos, NoSerie, TotalIVATrasladado, TotalIVARetenido, ISRRetenido, Moneda, TotalImpuestoRetenido, TotalImpuestoRetenidos, TotalImpuestoTrasladado, ListaConceptos.ToArray(), MetodoPago, NumCtaPago, RegimenFiscalProveedor, TipoDeComprobante)
 
                     If reportarProgreso IsNot Nothing Then
                         Dim ProgresoProc As New ProgresoProcesamiento()
@@ -598,10 +602,8 @@ Public Class Documentos
 
                     'ruta en servidor FTP
                     Dim rutaFTP1 As String
-                    ' This name comes from Folio alone, not UuidFile, so Serie is not part of it.
-                    ' With Serie "A" and Folio "200" the remote file is "200.xml", while the PDF
-                    ' branch would use "A200.xml".
-                    rutaFTP1 = IdEmpresa & "/" & rfcReceptor & "/" & rfcEmisor & "/" & Folio.Replace("/", "").Replace("\", "") & ".xml"
+                    ' Named like the PDF branch: Serie "A" and Folio "200" give "A200.xml".
+                    rutaFTP1 = IdEmpresa & "/" & rfcReceptor & "/" & rfcEmisor & "/" & UuidFile & ".xml"
 
                     UtileriasDocumentos.copiarArchivoFTP(tFilesXML(j), rutaFTP1, IdEmpresa)
 
@@ -612,12 +614,12 @@ Public Class Documentos
                         File.Copy(tFilesXML(j), RutaProces & "\" & rfcReceptor & "\" & rfcEmisor & "\" & Path.GetFileName(tFilesXML(j)), True)
                     End If
 
+                    Dim resAgregarfactura As Integer
+                    resAgregarfactura = sr.AgregarFacturaConImpuestos(Folio, IdEmpresa, FechaFac, SubTotal, Total, NoAprobacion, AnoAprobacion, NoCertificado, rfcEmisor, IdReceptor, "Biblioteca/" & rutaFTP1, "", IdTipoFactura, IdCentroCostos, NoSerie, TotalIVATrasladado, TotalIVARetenido, ISRRetenido, Moneda, TotalImpuestoRetenido, TotalImpuestoRetenidos, TotalImpuestoTrasladado, ListaConceptos.ToArray(), MetodoPago, NumCtaPago, RegimenFiscalProveedor, TipoDeComprobante)
+
                     If Borrado Then
                         objFile.Delete()
                     End If
-
-                    Dim resAgregarfactura As Integer
-                    resAgregarfactura = sr.AgregarFacturaConImpuestos(Folio, IdEmpresa, FechaFac, SubTotal, Total, NoAprobacion, AnoAprobacion, NoCertificado, rfcEmisor, IdReceptor, "Biblioteca/" & rutaFTP1, "", IdTipoFactura, IdCentroCostos, NoSerie, TotalIVATrasladado, TotalIVARetenido, ISRRetenido, Moneda, TotalImpuestoRetenido, TotalImpuestoRetenidos, TotalImpuestoTrasladado, ListaConceptos.ToArray(), MetodoPago, NumCtaPago, RegimenFiscalProveedor, TipoDeComprobante)
 
                     If reportarProgreso IsNot Nothing Then
                         Dim ProgresoProc As New ProgresoProcesamiento()
@@ -767,9 +769,10 @@ Public Class Documentos
                             ' Copy and delete happen only after every row succeeded. If any row
                             ' throws, the file stays in place and is read again on a later pass.
                             If BandProces = True Then
-                                ' Copies go flat into RutaProces by file name, so same-named files
-                                ' from different subfolders overwrite each other.
-                                File.Copy(archivoTXT, RutaProces & "\" & Path.GetFileName(archivoTXT), True)
+                                ' Copies keep their path below the input folder, so same-named
+                                ' files from different subfolders stay apart.
+                                Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(RutaProces, nombreArchivo)))
+                                File.Copy(archivoTXT, Path.Combine(RutaProces, nombreArchivo), True)
                             End If
                             If borrado = True Then
                                 File.Delete(archivoTXT)

@@ -55,32 +55,31 @@ Public Class OpinionCumplimiento
                         Console.WriteLine("Procesando: " & rutaRelativa)
                         resultado.AppendLine("Archivo: " & rutaRelativa)
                         resultado.AppendLine("Ruta completa: " & archivoPDF)
-                        ' Success is judged only by non-empty extracted text. The overload
-                        ' catches its own errors and still returns the text, so a PDF whose
-                        ' fields, date, registration or upload fail after extraction counts as
-                        ' processed and is copied or deleted by the flags. A PDF with no
-                        ' extractable text, or one that cannot be opened, counts as an error.
+                        ' Success is judged by non-empty returned text. The overload catches
+                        ' its own errors and returns "" when the fields, date, registration or
+                        ' upload fail, as for a PDF with no extractable text or one that cannot
+                        ' be opened; such a file counts as an error and stays in place.
                         Dim idText As String = ProcesarOpinionCumplimiento(archivoPDF, IdEmpresa)
 
                         If Not String.IsNullOrEmpty(idText) Then
-                            archivosProcesados += 1
-                            resultado.AppendLine("Estado: Procesado exitosamente")
-                            ' The copy runs before the delete, and an existing file of the
-                            ' same name in RutaProces is overwritten.
+                            ' The copy runs before the delete and keeps the file's path below
+                            ' the input folder; a copy from an earlier run is overwritten.
                             If BandProces Then
-                                File.Copy(archivoPDF, RutaProces & "\" & Path.GetFileName(archivoPDF), True)
+                                Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(RutaProces, rutaRelativa)))
+                                File.Copy(archivoPDF, Path.Combine(RutaProces, rutaRelativa), True)
                             End If
                             If Borrado Then
                                 File.Delete(archivoPDF)
                             End If
+                            archivosProcesados += 1
+                            resultado.AppendLine("Estado: Procesado exitosamente")
 
                         Else
                             archivosConError += 1
                             resultado.AppendLine("Estado: Error - No se extrajo contenido")
                         End If
                     Catch ex As Exception
-                        ' Only copy, delete or report failures arrive here. The file may
-                        ' already be counted as processed.
+                        ' Only copy, delete or report failures arrive here.
                         archivosConError += 1
                         If reportarProgreso IsNot Nothing Then
                             progreso.Errores = {ex.Message}
@@ -95,6 +94,7 @@ Public Class OpinionCumplimiento
                         progreso.Archivos = archivosPDF
                         progreso.TotalArchivos = archivosPDF.Length
                         reportarProgreso(progreso)
+                        progreso.Errores = Array.Empty(Of String)()
                     End If
 
                     resultado.AppendLine("----------------------------------------")
@@ -123,18 +123,19 @@ Public Class OpinionCumplimiento
 
     ''' <summary>
     ''' Returns the text of all pages, each followed by a NewLine, or "" if the PDF cannot be
-    ''' read. Field extraction, registration and upload run only after the text is read.
+    ''' read or its fields, registration or upload fail after the text is read.
     ''' </summary>
     Public Shared Function ProcesarOpinionCumplimiento(rutaArchivo As String, IdEmpresa As String) As String
         Dim texto As String = ""
         Try
             Using reader As New PdfReader(rutaArchivo)
                 Using pdfDoc As New PdfDocument(reader)
-                    Dim strategy As ITextExtractionStrategy = New SimpleTextExtractionStrategy()
                     Dim numPages As Integer = pdfDoc.GetNumberOfPages()
 
-                    ' iText numbers pages from 1 up to the page count inclusive.
+                    ' iText numbers pages from 1 up to the page count inclusive. A strategy keeps
+                    ' the text of every page it has read, so each page gets a new one.
                     For i As Integer = 1 To numPages
+                        Dim strategy As ITextExtractionStrategy = New SimpleTextExtractionStrategy()
                         Dim page As PdfPage = pdfDoc.GetPage(i)
                         Dim textFromPage As String = PdfTextExtractor.GetTextFromPage(page, strategy)
                         texto &= textFromPage & Environment.NewLine
@@ -153,9 +154,10 @@ Public Class OpinionCumplimiento
             ' lookbehind.
             Dim Nombre = System.Text.RegularExpressions.Regex.Match(contenido, "(?<=Nombre.*\n)[A-Z][A-Z0-9\s]+?(?=\s+(POSITIVO|NEGATIVO))").Value.Trim()
             ' A failed match yields empty group values, so a missing header gives "" for rfc
-            ' and folio instead of throwing.
+            ' and folio; an empty rfc is thrown below.
             Dim rfc = matchRFC.Groups(1).Value
             Dim folio = matchRFC.Groups(2).Value
+            If rfc = "" Then Throw New FormatException("No se encontró el RFC en el documento PDF")
 
             ' Sentido: NEGATIVO o POSITIVO
             Dim sentido = System.Text.RegularExpressions.Regex.Match(contenido, "NEGATIVO|POSITIVO").Value
@@ -182,18 +184,17 @@ Public Class OpinionCumplimiento
                 ' catch below then skips registration and upload.
                 fechaEmisionParsed = DateTime.ParseExact(fecha, "d 'de' MMMM 'de' yyyy 'a las' HH:mm 'horas'", culturaInfo)
             Else
-                ' This is caught below. The text is still returned, so the file is counted as
-                ' processed although it was not registered or uploaded.
+                ' This is caught below, and "" is returned, so the file counts as an error.
                 Throw New FormatException("No se encontró la fecha en el documento PDF")
             End If
             ' Id 0 is always sent. idrfc comes from ExisteRFCReceptor using the RFC extracted
-            ' above, which may be "".
+            ' above.
             Dim idtexto = obj.AgregarOpinionCumplimiento(0, rfc, Nombre, sentido, fechaEmisionParsed, encabezado, obligacion, folio, idrfc, Path.GetFileName(rutaArchivo))
 
-            ' A zero id is only written to the console. The event is still logged and the
-            ' upload still happens.
+            ' A zero id means nothing was stored: the file is neither logged nor uploaded.
             If idtexto = 0 Then
                 Console.WriteLine("Error al agregar Opinión de Cumplimiento")
+                Return ""
             End If
 
             ' Registrar el evento de procesamiento
@@ -211,9 +212,9 @@ Public Class OpinionCumplimiento
 
         Catch ex As Exception
             Console.WriteLine("Error al extraer texto del PDF: " & ex.Message)
+            texto = ""
         End Try
 
-        ' Text is returned even after a failure later in this method.
         Return texto
     End Function
 End Class

@@ -14,6 +14,8 @@ Public Class ServicioPooleador
     ''' </summary>
     Dim WithEvents _timer As Timers.Timer
     Dim sr As RegistroBibliotecaDigSoapClient
+    ''' <summary>Set by OnStop, so a poll still running does not enable the timer again.</summary>
+    Dim _detenido As Boolean
 
     Public Sub New()
         sr = New RegistroBibliotecaDigSoapClient
@@ -31,15 +33,16 @@ Public Class ServicioPooleador
         ' overflows Integer. For example, 15 gives 900000 ms.
         numMinutosEjec = Convert.ToInt32(MyAppConfig.AppSettings.Settings("FrecuenciaMinsEjecucion").Value)
         _timer.Interval = numMinutosEjec * 60000
-
-        ' Habilitamos el timer para ejecutarse
-        _timer.Enabled = True
+        _detenido = False
 
         RegistrarEvento("Se inicio servicio")
 
         ' The first poll runs inside OnStart, so the service reports started only after it
-        ' returns.
+        ' returns. The timer is enabled after it, so no timed poll runs alongside.
         Polear()
+
+        ' Habilitamos el timer para ejecutarse
+        _timer.Enabled = True
     End Sub
 
 
@@ -52,12 +55,14 @@ Public Class ServicioPooleador
 
         Polear()
 
-        _timer.Enabled = True
+        ' OnStop during the poll leaves the timer off.
+        _timer.Enabled = Not _detenido
         RegistrarEvento("Termino de poleo de archivos")
     End Sub
 
     Protected Overrides Sub OnStop()
         RegistrarEvento("Se detuvo el servicio")
+        _detenido = True
         _timer.Enabled = False
     End Sub
 

@@ -74,8 +74,9 @@ Public Class UtileriasDocumentos
                         FtpMnger.crearDirectorio(rutaParcial)
                     Catch ex As System.Net.WebException
                         ' An FTP "action not taken, file unavailable" reply is ignored and the
-                        ' loop goes on. Other failures are rethrown with the folder name.
-                        If DirectCast(ex.Response, System.Net.FtpWebResponse)?.StatusCode <> System.Net.FtpStatusCode.ActionNotTakenFileUnavailable Then
+                        ' loop goes on. Other failures, including those with no reply, are
+                        ' rethrown with the folder name.
+                        If If(DirectCast(ex.Response, System.Net.FtpWebResponse)?.StatusCode, System.Net.FtpStatusCode.Undefined) <> System.Net.FtpStatusCode.ActionNotTakenFileUnavailable Then
                             Throw New Exception("No se pudo crear el directorio '" & rutaParcial & "'. " & ex.ToString())
                         End If
                     End Try

@@ -37,7 +37,8 @@ Public Class frmHistorialEjecuciones
         Try
             rtbTextoLog.Clear()
             ' Leer línea por línea
-            Using reader As New StreamReader(ruta)
+            ' ReadWrite sharing lets a log that the service holds open be read.
+            Using reader As New StreamReader(New FileStream(ruta, FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
                 Dim linea As String
                 While Not reader.EndOfStream
                     ' Each line is re-ended with Environment.NewLine, so original line endings are
@@ -48,6 +49,7 @@ Public Class frmHistorialEjecuciones
             End Using
         Catch ex As Exception
             ' Manejo de errores
+            MessageBox.Show(Me, ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
     Private Sub AgregarLinea(linea As String)

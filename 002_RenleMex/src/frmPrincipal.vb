@@ -51,9 +51,10 @@ Public Class frmPrincipal
         'Proceso con timer
         tmrPooleador.Enabled = False
         ' Each tick goes through the button handler, so CarpetasEntrada is reread and both list
-        ' boxes are cleared on every pass.
+        ' boxes are cleared on every pass. Detener or a rejected licence during the pass clears
+        ' bandTimer, and the timer then stays off.
         btnIniciar_Click(sender, e)
-        tmrPooleador.Enabled = True
+        tmrPooleador.Enabled = bandTimer
     End Sub
 
     Private Sub btnIniciar_Click(sender As Object, e As EventArgs) Handles btnIniciar.Click
@@ -76,9 +77,10 @@ Public Class frmPrincipal
             Me.Refresh()
             ProcesaRuta(locs)
 
-            ' A rejected licence leaves the timer off, so Iniciar becomes available again here.
-            btnIniciar.Enabled = Not tmrPooleador.Enabled
-            btnDetener.Enabled = tmrPooleador.Enabled
+            ' A rejected licence leaves polling off, so Iniciar becomes available again here. A
+            ' tick turns the timer off during its pass, so bandTimer tells whether polling goes on.
+            btnIniciar.Enabled = Not bandTimer
+            btnDetener.Enabled = bandTimer
             Me.msPrincipal.Enabled = True
             Me.Cursor = Cursors.Default
             Me.Refresh()
@@ -135,9 +137,11 @@ Public Class frmPrincipal
                         ProcesarDocumentos(rutas)
                     End If
                 Else
+                    bandTimer = False
                     MsgBox("La licencia no es válida!", vbExclamation, "Mensaje")
                 End If
             Else
+                bandTimer = False
                 MsgBox("La licencia no es válida!", vbExclamation, "Mensaje")
             End If
         Catch ex As Exception
@@ -311,6 +315,7 @@ Public Class frmPrincipal
                     cmbTiposFactura.DisplayMember = "Nombre"
                     cmbTiposFactura.ValueMember = "IdTipoFactura"
                     cmbTiposFactura.DataSource = dtTipoF
+                    cmbTiposFactura.SelectedValue = CInt(MyAppConfig.AppSettings.Settings("TipoDocto").Value)
                     'Centros de costo
                     dtCentroC = dData.Tables("CentrosDeCostos")
                     cmbCentrosDeCostos.DisplayMember = "Nombre"
@@ -436,8 +441,8 @@ Public Class frmPrincipal
             lblFrecuenciaEjecucion.Text = "Cada " & MyAppConfig.AppSettings.Settings("FrecuenciaMinsEjecucion").Value & " Minutos"
             lblDocumentosProcesados.Text = "0"
             lblErroresDocumentosProcesados.Text = "0"
-            btnIniciar.Enabled = (Servicio?.Status = ServiceControllerStatus.Stopped)
-            btnDetener.Enabled = If(btnIniciar.Enabled, False, (Servicio?.Status = ServiceControllerStatus.Stopped))
+            btnIniciar.Enabled = (Servicio?.Status = ServiceControllerStatus.Stopped) AndAlso Not bandTimer
+            btnDetener.Enabled = If(btnIniciar.Enabled, False, bandTimer)
             ObtenerTiempoServicio()
         Else
             lblEstadoServicio.Text = "No instalado"
@@ -480,7 +485,7 @@ Public Class frmPrincipal
                 GuardarConfig()
                 Dim dirApp As String = System.IO.Path.GetDirectoryName(If(System.Reflection.Assembly.GetExecutingAssembly()?.Location, ""))
                 If Not dirApp Is String.Empty Then
-                    CrearReglaFirewall(Me.NombreServicio, System.IO.Path.Combine(dirApp, Me.NombreServicio + ".exe"))
+                    CrearReglaFirewall(Me.NombreServicio, System.IO.Path.Combine(dirApp, Me.NombreProcesos + ".exe"))
                 End If
                 ' Start returns without waiting for Running, so the refresh below may show the
                 ' start as pending.
@@ -558,8 +563,9 @@ Public Class frmPrincipal
                 If Not dirApp Is String.Empty Then
                     'Creamos el servicio
                     Dim Ruta As String = "RenleMex"
-                    ' The quotes around the path keep a folder name with spaces as one value.
-                    Dim comando As String = $"create {NombreServicio} binPath=""{dirApp}\{Ruta}.exe"" start=delayed-auto DisplayName=""Melritix del servicio de biblioteca digital"""
+                    ' The quotes around the path keep a folder name with spaces as one value; sc
+                    ' needs a space after each "option=".
+                    Dim comando As String = $"create {NombreServicio} binPath= ""{dirApp}\{Ruta}.exe"" start= delayed-auto DisplayName= ""Melritix del servicio de biblioteca digital"""
                     Await EjecutarComando(comando)
                 End If
             End If
@@ -652,18 +658,18 @@ Public Class frmPrincipal
     End Sub
 
     ''' <summary>
-    ''' CInt turns a Nothing SelectedValue into 0, so an unbound combo is saved as "0".
+    ''' An unbound combo (Nothing SelectedValue) keeps the value already stored.
     ''' RefreshSection makes later appSettings reads see the new values.
     ''' </summary>
     Private Sub GuardarConfig()
         MyAppConfig.AppSettings.Settings("LicenciaCliente").Value = txtLicencia.Text
-        MyAppConfig.AppSettings.Settings("TipoDocto").Value = CInt(cmbTiposFactura.SelectedValue)
-        MyAppConfig.AppSettings.Settings("CentroCosto").Value = CInt(cmbCentrosDeCostos.SelectedValue)
-        MyAppConfig.AppSettings.Settings("CentroCostoIR").Value = CInt(cmbCentrosDeCostosIngresosR.SelectedValue)
-        MyAppConfig.AppSettings.Settings("CentroCostoPE").Value = CInt(cmbCentrosDeCostosPagosE.SelectedValue)
-        MyAppConfig.AppSettings.Settings("CentroCostoPR").Value = CInt(cmbCentrosDeCostosPagosR.SelectedValue)
-        MyAppConfig.AppSettings.Settings("CentroCostoRE").Value = CInt(cmbCentrosDeCostosRetencionesE.SelectedValue)
-        MyAppConfig.AppSettings.Settings("CentroCostoRR").Value = CInt(cmbCentrosDeCostosRetencionesR.SelectedValue)
+        MyAppConfig.AppSettings.Settings("TipoDocto").Value = CInt(If(cmbTiposFactura.SelectedValue, MyAppConfig.AppSettings.Settings("TipoDocto").Value))
+        MyAppConfig.AppSettings.Settings("CentroCosto").Value = CInt(If(cmbCentrosDeCostos.SelectedValue, MyAppConfig.AppSettings.Settings("CentroCosto").Value))
+        MyAppConfig.AppSettings.Settings("CentroCostoIR").Value = CInt(If(cmbCentrosDeCostosIngresosR.SelectedValue, MyAppConfig.AppSettings.Settings("CentroCostoIR").Value))
+        MyAppConfig.AppSettings.Settings("CentroCostoPE").Value = CInt(If(cmbCentrosDeCostosPagosE.SelectedValue, MyAppConfig.AppSettings.Settings("CentroCostoPE").Value))
+        MyAppConfig.AppSettings.Settings("CentroCostoPR").Value = CInt(If(cmbCentrosDeCostosPagosR.SelectedValue, MyAppConfig.AppSettings.Settings("CentroCostoPR").Value))
+        MyAppConfig.AppSettings.Settings("CentroCostoRE").Value = CInt(If(cmbCentrosDeCostosRetencionesE.SelectedValue, MyAppConfig.AppSettings.Settings("CentroCostoRE").Value))
+        MyAppConfig.AppSettings.Settings("CentroCostoRR").Value = CInt(If(cmbCentrosDeCostosRetencionesR.SelectedValue, MyAppConfig.AppSettings.Settings("CentroCostoRR").Value))
         MyAppConfig.Save(ConfigurationSaveMode.Modified)
         RefreshSection("appSettings")
     End Sub

@@ -57,8 +57,10 @@ Namespace iText.Kernel.Pdf.Canvas.Parser.Listener
     Public Interface ITextExtractionStrategy
     End Interface
 
+    ''' <summary>Keeps the text of every page read with it, as iText's does.</summary>
     Public Class SimpleTextExtractionStrategy
         Implements ITextExtractionStrategy
+        Friend Texto As String = ""
     End Class
 
 End Namespace
@@ -72,10 +74,12 @@ Namespace iText.Kernel.Pdf.Canvas.Parser
 
         ''' <summary>
         ''' The page's text in the order the page draws it, one line of text a line, lines joined
-        ''' by "\n".
+        ''' by "\n", added to what the strategy already holds; the strategy's whole text is returned.
         ''' </summary>
         Public Shared Function GetTextFromPage(page As PdfPage, strategy As Listener.ITextExtractionStrategy) As String
-            Return ContentOrderTextExtractor.GetText(page.Pagina).Replace(vbCrLf, vbLf).Replace(vbCr, vbLf)
+            Dim simple = DirectCast(strategy, Listener.SimpleTextExtractionStrategy)
+            simple.Texto &= ContentOrderTextExtractor.GetText(page.Pagina).Replace(vbCrLf, vbLf).Replace(vbCr, vbLf)
+            Return simple.Texto
         End Function
 
     End Class

@@ -48,15 +48,23 @@ Public Module Entorno
     End Function
 
     ''' <summary>
-    ''' Writes a one-page PDF holding lineas top to bottom, one AddText each, in DejaVu Sans: the standard
-    ''' 14 fonts of PdfPig's builder have no accented letters, which the documents' labels need.
+    ''' Writes a PDF holding lineas top to bottom, one AddText each, in DejaVu Sans: the standard 14 fonts
+    ''' of PdfPig's builder have no accented letters, which the documents' labels need. A vbFormFeed
+    ''' line starts a new page.
     ''' </summary>
     Public Sub CrearPdf(ruta As String, ParamArray lineas() As String)
         Dim builder As New PdfDocumentBuilder()
         Dim fuente = builder.AddTrueTypeFont(File.ReadAllBytes("/usr/share/fonts/truetype/dejavu/DejaVuSans.ttf"))
         Dim pagina = builder.AddPage(UglyToad.PdfPig.Content.PageSize.Letter)
-        For i As Integer = 0 To lineas.Length - 1
-            pagina.AddText(lineas(i), 8, New PdfPoint(30, 760 - i * 12), fuente)
+        Dim y = 760
+        For Each linea In lineas
+            If linea = vbFormFeed Then
+                pagina = builder.AddPage(UglyToad.PdfPig.Content.PageSize.Letter)
+                y = 760
+                Continue For
+            End If
+            pagina.AddText(linea, 8, New PdfPoint(30, y), fuente)
+            y -= 12
         Next
         File.WriteAllBytes(ruta, builder.Build())
     End Sub

@@ -15,4 +15,14 @@ Public Class NotificacionesParserTests
         Assert.Equal(New DateTime(2026, 8, 12), registros(1).FechaNotificacion.Value)
     End Sub
 
+    <Fact>
+    Public Sub ParseNotificacionesText_UneElRegistroPartidoYLeeFechasDeUnDigito()
+        Dim registros = TxtNotificacionesParser.ParseNotificacionesText(String.Join(vbLf, {"Pendientes", "folio: F3 | autoridad: SAT | acto administrativo: OFICIO", "INVITACION", "| rfc: BBB010101BBB | fecha notificacion: 5/8/2026"}))
+
+        Dim r = Assert.Single(registros)
+        Assert.Equal("Pendientes", r.Seccion)
+        Assert.EndsWith("INVITACION", r.ActoAdministrativo)
+        Assert.Equal(New DateTime(2026, 8, 5), r.FechaNotificacion.Value)
+    End Sub
+
 End Class

@@ -28,22 +28,24 @@ Public Class ProcesadoresTests
     End Sub
 
     ''' <summary>
-    ''' Writes nombre (its {0} a new guid) holding lineas, a PDF or a text, into a new folder, runs procesar
-    ''' over it and checks the upload under remota, the copy in RutaProces, the source gone and the
-    ''' log line; returns the record stored last in tabla.
+    ''' Writes nombre (its {0} a new guid) holding lineas, a PDF or a text, into the subfolder "sub" of a
+    ''' new folder, runs procesar over it with a RutaProces not made yet and checks the upload under
+    ''' remota, the copy under RutaProces/sub, the source gone and the log line; returns the record
+    ''' stored last in tabla.
     ''' </summary>
     Private Function ProcesarArchivo(procesar As Func(Of String(), String, Boolean, Boolean, Boolean, String, Action(Of ProgresoProcesamiento), String),
                                      nombre As String, remota As String, evento As String, tabla As String, ParamArray lineas() As String) As DataRow
         Dim carpeta = Entrada()
+        Dim sub_ = Directory.CreateDirectory(Path.Combine(carpeta, "sub")).FullName
         nombre = String.Format(nombre, Guid.NewGuid().ToString("N"))
-        If nombre.EndsWith(".pdf") Then CrearPdf(Path.Combine(carpeta, nombre), lineas) Else File.WriteAllLines(Path.Combine(carpeta, nombre), lineas)
+        If nombre.EndsWith(".pdf") Then CrearPdf(Path.Combine(sub_, nombre), lineas) Else File.WriteAllLines(Path.Combine(sub_, nombre), lineas)
 
-        procesar({carpeta}, "0", False, True, True, _proces, AddressOf Progreso)
+        procesar({carpeta}, "0", True, True, True, Path.Combine(_proces, "nueva"), AddressOf Progreso)
 
         Assert.Empty(_errores)
         Assert.True(File.Exists(Path.Combine(RunDir, "ftp", remota, nombre)), remota & "/" & nombre)
-        Assert.True(File.Exists(Path.Combine(_proces, nombre)))
-        Assert.False(File.Exists(Path.Combine(carpeta, nombre)))
+        Assert.True(File.Exists(Path.Combine(_proces, "nueva", "sub", nombre)))
+        Assert.False(File.Exists(Path.Combine(sub_, nombre)))
         Assert.Contains(evento & nombre, LogDeHoy())
         Return Registros(tabla).Last()
     End Function
@@ -70,25 +72,28 @@ Public Class ProcesadoresTests
         File.WriteAllText(Path.Combine(raiz, "f2.xml"), Cfdi("B", "201", u(1)))
         File.WriteAllText(Path.Combine(ingresos, "f3.xml"), Cfdi("C", "300", u(2)))
         File.WriteAllText(Path.Combine(raiz, "sin.xml"), "<cfdi:Comprobante/>")
+        File.WriteAllText(Path.Combine(raiz, "mal.xml"), Cfdi("D", "400", Guid.NewGuid().ToString()).Replace(" Total=""1160.00""", " Total=""x"""))
         File.WriteAllLines(Path.Combine(ingresos, "meta.txt"), {"Uuid~Estatus~FechaCancelacion", u(0) & "~0~2024-05-01", u(2) & "~1~"})
         File.WriteAllLines(Path.Combine(raiz, "otro.txt"), {"Uuid~Estatus~FechaCancelacion", u(1) & "~0~2024-05-01"})
 
         Documentos.Procesar({raiz}, "0", 0, 1, 2, 3, 4, 5, 6, "0004", True, True, True, _proces, AddressOf Progreso)
         Documentos.ProcesarMetadata({raiz}, "0", True, True, True, _proces, AddressOf Progreso)
 
-        Assert.Equal({"Archivo sin Declaración XML: " & Path.Combine(raiz, "sin.xml")}, _errores)
+        Assert.Equal(2, _errores.Count)
+        Assert.Contains("Archivo sin Declaración XML: " & Path.Combine(raiz, "sin.xml"), _errores)
+        Assert.Contains(_errores, Function(e) e.EndsWith(" " & Path.Combine(raiz, "mal.xml")))
         Dim remota = Path.Combine(RunDir, "ftp", "0", "RRR010101RR1", "EEE010101EE1")
-        Assert.All({"A200.xml", "A200.pdf", "201.xml", "300.xml"}, Sub(f) Assert.True(File.Exists(Path.Combine(remota, f)), f))
+        Assert.All({"A200.xml", "A200.pdf", "B201.xml", "C300.xml"}, Sub(f) Assert.True(File.Exists(Path.Combine(remota, f)), f))
         Assert.All({"f1.xml", "f1.pdf", "f2.xml", "f3.xml"}, Sub(f) Assert.True(File.Exists(Path.Combine(_proces, "RRR010101RR1", "EEE010101EE1", f)), f))
-        Assert.Equal({"otro.txt", "sin.xml"}, Directory.GetFiles(raiz, "*", SearchOption.AllDirectories).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f))
-        Assert.True(File.Exists(Path.Combine(_proces, "meta.txt")))
+        Assert.Equal({"mal.xml", "otro.txt", "sin.xml"}, Directory.GetFiles(raiz, "*", SearchOption.AllDirectories).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f))
+        Assert.True(File.Exists(Path.Combine(_proces, "Ingresos - emitidos", "meta.txt")))
 
         Dim receptor = Registros("EmpresaReceptora").Single(Function(e) e("RFC") = "RRR010101RR1" AndAlso e("idCliente") = "0")
         Dim facturas = u.Select(Function(x) Registros("Factura").Single(Function(f) f("uuid") = x)).ToArray()
-        Assert.Equal({"200 A 1000 1160 160 1 " & receptor("Id") & " Biblioteca/0/RRR010101RR1/EEE010101EE1/A200.xml Biblioteca/0/RRR010101RR1/EEE010101EE1/A200.pdf Cancelado 2024-05-01",
-                      "201 B 1000 1160 160 1 " & receptor("Id") & " Biblioteca/0/RRR010101RR1/EEE010101EE1/201.xml   ",
-                      "300 C 1000 1160 160 2 " & receptor("Id") & " Biblioteca/0/RRR010101RR1/EEE010101EE1/300.xml  Vigente "},
-                     facturas.Select(Function(f) String.Join(" ", f("Folio"), f("Serie"), f("SubTotal"), f("Total"), f("iva"), f("IdCentroDeCostos"), f("IdEmpresaReceptora"), f("Xml"), f("Pdf"), f("estatus"), f("fechaCancelacionStr"))))
+        Assert.Equal({"200 A 1000 1160 160 1 " & receptor("Id") & " Biblioteca/0/RRR010101RR1/EEE010101EE1/A200.xml Biblioteca/0/RRR010101RR1/EEE010101EE1/A200.pdf Cancelado 2024-05-01 601",
+                      "201 B 1000 1160 160 1 " & receptor("Id") & " Biblioteca/0/RRR010101RR1/EEE010101EE1/B201.xml    601",
+                      "300 C 1000 1160 160 2 " & receptor("Id") & " Biblioteca/0/RRR010101RR1/EEE010101EE1/C300.xml  Vigente  601"},
+                     facturas.Select(Function(f) String.Join(" ", f("Folio"), f("Serie"), f("SubTotal"), f("Total"), f("iva"), f("IdCentroDeCostos"), f("IdEmpresaReceptora"), f("Xml"), f("Pdf"), f("estatus"), f("fechaCancelacionStr"), f("regimen"))))
         Dim concepto = Registros("Factura_lstConceptos").Single(Function(c) c("IdRegistro") = facturas(0)("Id"))
         Assert.Equal("2 Pieza P1 Servicio contable 500 1000", String.Join(" ", concepto("Cantidad"), concepto("Unidad"), concepto("NoIdentidicacion"), concepto("Descripcion"), concepto("ValorUnitario"), concepto("Importe")))
     End Sub
@@ -113,6 +118,7 @@ Public Class ProcesadoresTests
 
     <Fact>
     Public Sub DIOT_RegistraYSubeElPdf()
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("en-US")
         Dim r = ProcesarArchivo(AddressOf DIOT.ProcesarDIOTs, "DIOT{0}.pdf", "AAA010101AAA/DIOT", "PDF de DIOT procesado:", "DIOT",
             "Declaración Informativa de Operaciones con Terceros",
             "RFC: AAA010101AAA",
@@ -142,20 +148,27 @@ Public Class ProcesadoresTests
             "Fecha y hora de presentación: 28/03/2024 12:05",
             "Número de operación: 240055555",
             "Línea de Captura: 0424ABCD1234",
-            "Importe total a pagar: $12,345",
+            "Importe total a pagar: $1,246,912.50",
             "Concepto de pago 1: ISR personas morales",
-            "Impuesto a cargo: 12,345",
-            "Cantidad a cargo: 12,345",
-            "Cantidad a pagar: 12,345")
+            "Impuesto a cargo: 12,345.50",
+            "Cantidad a cargo: 12,345.50",
+            "Cantidad a pagar: 12,345.50",
+            vbFormFeed,
+            "Concepto de pago 2: IVA actos propios",
+            "Impuesto a cargo: 1,234,567",
+            "Cantidad a cargo: 1,234,567",
+            "Cantidad a pagar: 1,234,567")
 
-        Assert.Equal({"AAA010101AAA", "EMPRESA DEMO SA DE CV", "2023", "Del Ejercicio", "240055555", "Normal", "0424ABCD1234", "12345"},
+        Assert.Equal({"AAA010101AAA", "EMPRESA DEMO SA DE CV", "2023", "Del Ejercicio", "240055555", "Normal", "0424ABCD1234", "1246912.50"},
                      {r("RFC"), r("RazonSocial"), r("Ejercicio"), r("Periodo"), r("NumeroOperacion"), r("TipoDeclaracion"), r("LineaCaptura"), r("ImportePagar")})
         Assert.StartsWith("2024-03-28T12:05:00", r("FechaHoraPresentacion").ToString())
-        Assert.Equal("ISR personas morales#12,345#12,345#12,345", Registros("Anual_listaConceptos").Last()("Valor"))
+        Assert.Equal({"ISR personas morales#12,345.50#12,345.50#12,345.50", "IVA actos propios#1,234,567#1,234,567#1,234,567"},
+                     Registros("Anual_listaConceptos").Where(Function(c) c("IdRegistro") = r("Id")).Select(Function(c) c("Valor")))
     End Sub
 
     <Fact>
     Public Sub DefinitivosOProvisionales_RegistraConSusConceptosYSubeElPdf()
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("en-US")
         Dim r = ProcesarArchivo(AddressOf DefinitivosOProvisionales.ProcesaDyP, "DyP{0}.pdf", "AAA010101AAA/DefinitivosOProvisionales", "PDF de definitivos o provisionales procesado:", "DefinitivoYProvisional",
             "Declaración Provisional o Definitiva de Impuestos Federales",
             "RFC: AAA010101AAA",
@@ -167,18 +180,24 @@ Public Class ProcesadoresTests
             "Fecha y hora de presentación: 17/04/2024 09:15",
             "Número de operación: 240077777",
             "Línea de Captura: 0424EFGH5678",
-            "Importe total a pagar: $5,230",
+            "Importe total a pagar: $6,230.50",
             "Vigente hasta: 30/04/2024",
             "Concepto de pago 1: IVA actos propios",
-            "A cargo: 5,230",
-            "Cantidad a cargo: 5,230",
-            "Cantidad a pagar: 5,230")
+            "A cargo: 5,230.50",
+            "Cantidad a cargo: 5,230.50",
+            "Cantidad a pagar: 5,230.50",
+            vbFormFeed,
+            "Concepto de pago 2: ISR retenciones",
+            "A cargo: 1,000",
+            "Cantidad a cargo: 1,000",
+            "Cantidad a pagar: 1,000")
 
-        Assert.Equal({"AAA010101AAA", "EMPRESA DEMO SA DE CV", "2024", "Mensual", "Marzo", "240077777", "Normal", "0424EFGH5678", "5230"},
+        Assert.Equal({"AAA010101AAA", "EMPRESA DEMO SA DE CV", "2024", "Mensual", "Marzo", "240077777", "Normal", "0424EFGH5678", "6230.50"},
                      {r("RFC"), r("RazonSocial"), r("Ejercicio"), r("Periodicidad"), r("Periodo"), r("NumeroOperacion"), r("TipoDeclaracion"), r("LineaCaptura"), r("ImportePagar")})
         Assert.StartsWith("2024-04-17T09:15:00", r("FechaHoraPresentacion").ToString())
         Assert.StartsWith("2024-04-30T00:00:00", r("Vigencia").ToString())
-        Assert.Equal("IVA actos propios#5,230#5,230#5,230", Registros("DefinitivoYProvisional_listaConceptos").Last()("Valor"))
+        Assert.Equal({"IVA actos propios#5,230.50#5,230.50#5,230.50", "ISR retenciones#1,000#1,000#1,000"},
+                     Registros("DefinitivoYProvisional_listaConceptos").Where(Function(c) c("IdRegistro") = r("Id")).Select(Function(c) c("Valor")))
     End Sub
 
     <Fact>
@@ -197,7 +216,8 @@ Public Class ProcesadoresTests
             "Fecha y Hora de Certificación: 2024-03-15 10:31:00",
             "||1.1|ABCD|2024-03-15T10:31:00||",
             "Sello del SAT:",
-            "QUJDREVGR0g=")
+            "QUJDREVG",
+            "R0g=")
 
         Assert.Equal({"ACUSE DE RECEPCIÓN", "12345678", "AAA010101AAA", "2024-02", "AAA010101AAA202402BN.zip", "Balanza de comprobación", "Normal", "RECIBIDO", "00001000000504465028", "||1.1|ABCD|2024-03-15T10:31:00||", "QUJDREVGR0g="},
                      {r("TipoAcuse"), r("Folio"), r("RFCContribuyente"), r("Periodo"), r("NombreArchivo"), r("TipoArchivo"), r("TipoEnvio"), r("Estatus"), r("NoSerieCertificadoSAT"), r("CadenaOriginalCertificacionDigitalSAT"), r("SelloSAT")})
@@ -227,6 +247,7 @@ Public Class ProcesadoresTests
             "1 Servicios de contabilidad 100 01/01/2001",
             "Regímenes: Régimen Fecha Inicio Fecha Fin",
             "General de Ley Personas Morales 01/01/2001",
+            vbFormFeed,
             "Obligaciones:")
 
         Assert.Equal({"CUAUHTEMOC, CIUDAD DE MEXICOA 15 DE MARZO DE 2024", "AAA010101AAA", "EMPRESA DEMO SA DE CV", "SOCIEDAD ANONIMA DE CAPITAL VARIABLE", "06600", "REFORMA ", "100", "2 ", "JUAREZ", "CUAUHTEMOC ", "CIUDAD DE MEXICO ", "1 Servicios de contabilidad 100 01/01/2001", "General de Ley Personas Morales 01/01/2001"},
@@ -261,6 +282,25 @@ Public Class ProcesadoresTests
             AddressOf BuzonIMSS.ProcesarBuzonIMSS, AddressOf ConstanciaFiscalSAT.ProcesaConstanciaFiscalSAT, AddressOf Documentos.ProcesarMetadata}
 
         Assert.All(procesadores, Sub(p) Assert.Equal("Error: La ruta especificada no existe: " & falta, p({falta}, "0", True, False, False, _proces, AddressOf Progreso)))
+    End Sub
+
+    <Fact>
+    Public Sub UnPdfSinSusDatos_NoSeRegistraNiSeMueve()
+        Dim carpeta = Entrada()
+        Dim nombres = {"OP", "DIOT", "ADyP", "DyP", "AR", "const_fiscal"}.Select(Function(x) x & Guid.NewGuid().ToString("N") & ".pdf").ToArray()
+        For Each n In nombres
+            CrearPdf(Path.Combine(carpeta, n), "Documento sin datos")
+        Next
+        Dim procesadores As Func(Of String(), String, Boolean, Boolean, Boolean, String, Action(Of ProgresoProcesamiento), String)() = {
+            AddressOf OpinionCumplimiento.ProcesarOpinionesCumplimiento, AddressOf DIOT.ProcesarDIOTs, AddressOf Anuales.ProcesaAnuales,
+            AddressOf DefinitivosOProvisionales.ProcesaDyP, AddressOf ContabilidadElectronica.ProcesarAcuses, AddressOf ConstanciaFiscalSAT.ProcesaConstanciaFiscalSAT}
+
+        For Each p In procesadores
+            p({carpeta}, "0", False, True, True, _proces, AddressOf Progreso)
+        Next
+
+        Assert.All(nombres, Sub(n) Assert.True(File.Exists(Path.Combine(carpeta, n)), n))
+        Assert.Empty(Directory.GetFiles(_proces))
     End Sub
 
     <Theory>

@@ -68,12 +68,16 @@ Public Class VentanaTests
 
     <Fact>
     Public Sub VentanaPrincipal_AbreConSusRecursosYLaLicenciaRechazada()
+        Poner("CentroCosto", "7")
         Using v As New frmPrincipal()
             Assert.Equal({"Licencia no válida!"}, Cuadros(AddressOf v.Show))
 
             Assert.Equal("No instalado", Ctl(Of Label)(v, "lblEstadoServicio").Text)
             Assert.Null(Ctl(Of ComboBox)(v, "cmbTiposFactura").DataSource)
+            v.Close()
         End Using
+        ' The combos were never bound, so closing keeps the stored selection.
+        Assert.Equal("7", Guardado("CentroCosto"))
     End Sub
 
     <Fact>

@@ -42,8 +42,8 @@ Namespace LogicaNegocios
 Public Module TxtNotificacionesParser
 	''' <summary>
 	''' Never returns Nothing, and null or whitespace input gives an empty list. Lines of two or
-	''' more "=" or "-" are skipped. A line with neither ":" nor "|" becomes the current section.
-	''' Every other line is parsed as a record.
+	''' more "=" or "-" are skipped. A line with neither ":" nor "|" becomes the current section,
+	''' unless a record split across lines is being joined. Every other line is parsed as a record.
 	''' </summary>
 	Public Function ParseNotificacionesText(text As String) As List(Of NotificacionRecord)
 		Dim results As New List(Of NotificacionRecord)()
@@ -72,7 +72,7 @@ Public Module TxtNotificacionesParser
 			End If
 
 			' A heading applies to every following record until the next heading.
-			If Not rawLine.Contains(":") AndAlso Not rawLine.Contains("|") Then
+			If Not rawLine.Contains(":") AndAlso Not rawLine.Contains("|") AndAlso accumulator.Length = 0 Then
 				currentSection = rawLine
 			Else
 				Dim m As Match = singleLineRegex.Match(rawLine)
@@ -89,9 +89,8 @@ Public Module TxtNotificacionesParser
 
                     Dim fechaStr As String = m.Groups("fecha").Value.Trim()
 					Dim fechaValue As DateTime
-                    ' A one-digit day or month passes the regex but fails "dd/MM/yyyy".
-                    ' FechaNotificacion then stays Nothing, and the record is still added.
-                    If DateTime.TryParseExact(fechaStr, "dd/MM/yyyy", CultureInfo.InvariantCulture, DateTimeStyles.None, fechaValue) Then
+                    ' "d/M/yyyy" reads one- and two-digit days and months, as the regex allows.
+                    If DateTime.TryParseExact(fechaStr, "d/M/yyyy", CultureInfo.InvariantCulture, DateTimeStyles.None, fechaValue) Then
                         rec.FechaNotificacion = fechaValue
                     End If
 
@@ -115,7 +114,7 @@ Public Module TxtNotificacionesParser
 
                         Dim fechaAcumulada As String = mAcumulado.Groups("fecha").Value.Trim()
                         Dim fechaValorAcumulado As DateTime
-                        If DateTime.TryParseExact(fechaAcumulada, "dd/MM/yyyy", CultureInfo.InvariantCulture, DateTimeStyles.None, fechaValorAcumulado) Then
+                        If DateTime.TryParseExact(fechaAcumulada, "d/M/yyyy", CultureInfo.InvariantCulture, DateTimeStyles.None, fechaValorAcumulado) Then
                             recAcumulado.FechaNotificacion = fechaValorAcumulado
                         End If
 
