@@ -38,7 +38,10 @@ Public NotInheritable Class BuzonIMSS
         Catch ex As Exception
             ' Undo any partial work, then close, so the next Open on the shared connection does
             ' not fail for being already open.
-            transaction.Rollback()
+            Try
+                transaction.Rollback()
+            Catch
+            End Try
             ConexionBD.conexion.Close()
             Throw ex
         End Try
@@ -73,7 +76,10 @@ Public NotInheritable Class BuzonIMSS
             transaction.Commit()
             ConexionBD.conexion.Close()
         Catch ex As Exception
-            transaction.Rollback()
+            Try
+                transaction.Rollback()
+            Catch
+            End Try
             ConexionBD.conexion.Close()
             Throw ex
         End Try
@@ -101,7 +107,10 @@ Public NotInheritable Class BuzonIMSS
             transaction.Commit()
             ConexionBD.conexion.Close()
         Catch ex As Exception
-            transaction.Rollback()
+            Try
+                transaction.Rollback()
+            Catch
+            End Try
             ConexionBD.conexion.Close()
             Throw ex
         End Try

@@ -130,7 +130,10 @@ Public NotInheritable Class ConstanciaFiscalSAT
         Catch ex As Exception
             ' Rolls back everything done by the procedure call, then closes and rethrows, so the
             ' caller sees the original exception and the connection is left closed.
-            transa.Rollback()
+            Try
+                transa.Rollback()
+            Catch
+            End Try
             ConexionBD.conexion.Close()
             Throw ex
         End Try
@@ -172,9 +175,12 @@ Public NotInheritable Class ConstanciaFiscalSAT
         Dim resultado As Integer = 0
 
         Dim _RFC As String = RFC.Trim()
-        ' Unlike the add path, the RFC length is not checked here. Any trimmed RFC that is not
-        ' exactly 13 characters is treated as MORAL. TipoPersona is not sent to the procedure, so
-        ' it only decides which name fields are nulled.
+        ' As in the add path, a trimmed RFC of 13 characters is FISICA and one of 12 is MORAL;
+        ' any other length throws before the connection is opened. TipoPersona is not sent to the
+        ' procedure, so it only decides which name fields are nulled.
+        If (_RFC.Length <> 12 AndAlso _RFC.Length <> 13) Then
+            Throw New Exception("El formato del RFC no es válido. Debe tener 12 o 13 caracteres.")
+        End If
         Dim _tipo_persona As String = If(_RFC.Length = 13, "FISICA", "MORAL")
 
         ConexionBD.conexion.Open()
@@ -238,7 +244,10 @@ Public NotInheritable Class ConstanciaFiscalSAT
             transa.Commit()
             ConexionBD.conexion.Close()
         Catch ex As Exception
-            transa.Rollback()
+            Try
+                transa.Rollback()
+            Catch
+            End Try
             ConexionBD.conexion.Close()
             Throw ex
         End Try
@@ -274,7 +283,10 @@ Public NotInheritable Class ConstanciaFiscalSAT
             transa.Commit()
             ConexionBD.conexion.Close()
         Catch ex As Exception
-            transa.Rollback()
+            Try
+                transa.Rollback()
+            Catch
+            End Try
             ConexionBD.conexion.Close()
             Throw ex
         End Try

@@ -44,7 +44,10 @@ Public NotInheritable Class DIOT
         Catch ex As Exception
             ' Rollback must come before Close, because the transaction needs the open connection.
             ' The caught exception is rethrown after cleanup.
-            tran.Rollback()
+            Try
+                tran.Rollback()
+            Catch
+            End Try
             ConexionBD.conexion.Close()
             Throw ex
         End Try
@@ -84,7 +87,10 @@ Public NotInheritable Class DIOT
             tran.Commit()
             ConexionBD.conexion.Close()
         Catch ex As Exception
-            tran.Rollback()
+            Try
+                tran.Rollback()
+            Catch
+            End Try
             ConexionBD.conexion.Close()
             Throw ex
         End Try
@@ -115,7 +121,10 @@ Public NotInheritable Class DIOT
             tran.Commit()
             ConexionBD.conexion.Close()
         Catch ex As Exception
-            tran.Rollback()
+            Try
+                tran.Rollback()
+            Catch
+            End Try
             ConexionBD.conexion.Close()
             Throw ex
         End Try

@@ -161,7 +161,10 @@ Public Class DyPAnual
             tran.Commit()
             ConexionBD.conexion.Close()
         Catch ex As Exception
-            tran.Rollback()
+            Try
+                tran.Rollback()
+            Catch
+            End Try
             msgBack = ex.Message
             Console.WriteLine(ex.Message)
             ConexionBD.conexion.Close()

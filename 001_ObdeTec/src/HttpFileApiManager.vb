@@ -49,13 +49,15 @@ Public Class HttpFileApiManager
     ''' </summary>
     Public Function existeDirectorio(rutaDirectorio As String) As Boolean Implements FileManager.existeDirectorio
         Try
-            Dim client As New HttpClient()
-            Dim param As New With {.ApiKey = _apiKey, .IdEmpresa = _idEmpresa, .Tipo = _tipo, .RutaDirectorio = rutaDirectorio}
-            Dim response = client.PostAsJsonAsync(_urlBase + "/Directorios/Existe", param).Result
-            If response.IsSuccessStatusCode Then
-                Dim respuesta = response.Content.ReadAsStringAsync.Result
-                Return respuesta.ToLower = "true"
-            End If
+            Using client As New HttpClient()
+                Dim param As New With {.ApiKey = _apiKey, .IdEmpresa = _idEmpresa, .Tipo = _tipo, .RutaDirectorio = rutaDirectorio}
+                Using response = client.PostAsJsonAsync(_urlBase + "/Directorios/Existe", param).Result
+                    If response.IsSuccessStatusCode Then
+                        Dim respuesta = response.Content.ReadAsStringAsync.Result
+                        Return respuesta.ToLower = "true"
+                    End If
+                End Using
+            End Using
         Catch ex As Exception
         End Try
         Return False
@@ -66,14 +68,16 @@ Public Class HttpFileApiManager
     ''' </summary>
     Public Function existeArchivo(rutaArchivo As String) As Boolean Implements FileManager.existeArchivo
         Try
-            Dim client As New HttpClient()
-            Dim param As New With {.ApiKey = _apiKey, .IdEmpresa = _idEmpresa, .Tipo = _tipo, .RutaArchivo = rutaArchivo}
-            Dim response = client.PostAsJsonAsync(_urlBase + "/Archivos/Existe", param).Result
-            If response.IsSuccessStatusCode Then
+            Using client As New HttpClient()
+                Dim param As New With {.ApiKey = _apiKey, .IdEmpresa = _idEmpresa, .Tipo = _tipo, .RutaArchivo = rutaArchivo}
+                Using response = client.PostAsJsonAsync(_urlBase + "/Archivos/Existe", param).Result
+                    If response.IsSuccessStatusCode Then
 
-                Dim respuesta = response.Content.ReadAsStringAsync.Result
-                Return respuesta.ToLower = "true"
-            End If
+                        Dim respuesta = response.Content.ReadAsStringAsync.Result
+                        Return respuesta.ToLower = "true"
+                    End If
+                End Using
+            End Using
         Catch ex As Exception
         End Try
         Return False
@@ -84,16 +88,18 @@ Public Class HttpFileApiManager
     ''' </summary>
     Public Sub crearDirectorio(rutaDirectorio As String) Implements FileManager.crearDirectorio
         Try
-            Dim client As New HttpClient()
-            Dim param As New With {.ApiKey = _apiKey, .IdEmpresa = _idEmpresa, .Tipo = _tipo, .RutaDirectorio = rutaDirectorio}
-            Dim response = client.PostAsJsonAsync(_urlBase + "/Directorios/Crear", param).Result
-            If response.IsSuccessStatusCode Then
-                Dim respuesta = response.Content.ReadAsStringAsync.Result
-                Dim resultadoBase = JsonConvert.DeserializeObject(Of ResultadoApi)(respuesta)
-                If resultadoBase.Exito = False Then
-                    Throw New Exception(resultadoBase.Mensaje)
-                End If
-            End If
+            Using client As New HttpClient()
+                Dim param As New With {.ApiKey = _apiKey, .IdEmpresa = _idEmpresa, .Tipo = _tipo, .RutaDirectorio = rutaDirectorio}
+                Using response = client.PostAsJsonAsync(_urlBase + "/Directorios/Crear", param).Result
+                    If response.IsSuccessStatusCode Then
+                        Dim respuesta = response.Content.ReadAsStringAsync.Result
+                        Dim resultadoBase = JsonConvert.DeserializeObject(Of ResultadoApi)(respuesta)
+                        If resultadoBase.Exito = False Then
+                            Throw New Exception(resultadoBase.Mensaje)
+                        End If
+                    End If
+                End Using
+            End Using
         Catch ex As Exception
             Throw New Exception("No se pudo crear el directorio. " & ex.ToString)
         End Try
@@ -107,28 +113,30 @@ Public Class HttpFileApiManager
     Public Sub copiarArchivo(rutaAbsolutaOrigen As String, directorioFtpDestino As String) Implements FileManager.copiarArchivo
         Try
             Dim byteDataCuerpo As Byte() = IO.File.ReadAllBytes(rutaAbsolutaOrigen)
-            Dim client As New HttpClient()
-            Dim Base64String As String = Convert.ToBase64String(byteDataCuerpo)
-            Dim param As New With {.ApiKey = _apiKey,
-                                  .IdEmpresa = _idEmpresa,
-                                  .Tipo = _tipo,
-                                  .NombreArchivo = IO.Path.GetFileName(rutaAbsolutaOrigen),
-                                  .RutaArchivo = directorioFtpDestino,
-                                  .ArchivoBase64 = Base64String
-                                  }
-            Dim response = client.PostAsJsonAsync(_urlBase + "/Archivos/Crear", param).Result
-            If response.IsSuccessStatusCode Then
-                Dim respuesta = response.Content.ReadAsStringAsync.Result
-                Dim resultadoBase = JsonConvert.DeserializeObject(Of ResultadoApi)(respuesta)
-                If resultadoBase.Exito = False Then
-                    Throw New Exception(resultadoBase.Mensaje)
-                End If
-            Else
-                ' On a failed status the reason phrase and the body text are joined into the error
-                ' message.
-                Dim respuesta = response.Content.ReadAsStringAsync.Result
-                Throw New Exception(response.ReasonPhrase & respuesta)
-            End If
+            Using client As New HttpClient()
+                Dim Base64String As String = Convert.ToBase64String(byteDataCuerpo)
+                Dim param As New With {.ApiKey = _apiKey,
+                                      .IdEmpresa = _idEmpresa,
+                                      .Tipo = _tipo,
+                                      .NombreArchivo = IO.Path.GetFileName(rutaAbsolutaOrigen),
+                                      .RutaArchivo = directorioFtpDestino,
+                                      .ArchivoBase64 = Base64String
+                                      }
+                Using response = client.PostAsJsonAsync(_urlBase + "/Archivos/Crear", param).Result
+                    If response.IsSuccessStatusCode Then
+                        Dim respuesta = response.Content.ReadAsStringAsync.Result
+                        Dim resultadoBase = JsonConvert.DeserializeObject(Of ResultadoApi)(respuesta)
+                        If resultadoBase.Exito = False Then
+                            Throw New Exception(resultadoBase.Mensaje)
+                        End If
+                    Else
+                        ' On a failed status the reason phrase and the body text are joined into the error
+                        ' message.
+                        Dim respuesta = response.Content.ReadAsStringAsync.Result
+                        Throw New Exception(response.ReasonPhrase & respuesta)
+                    End If
+                End Using
+            End Using
         Catch ex As Exception
             ' ex.ToString puts the inner type and stack trace into the message text; the caught
             ' exception is not attached as InnerException.

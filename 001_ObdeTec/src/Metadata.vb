@@ -37,7 +37,10 @@ Public NotInheritable Class Metadata
                 conexion.Close()
             End With
         Catch ex As Exception
-            tran.Rollback()
+            Try
+                tran.Rollback()
+            Catch
+            End Try
             conexion.Close()
             Throw ex
         End Try

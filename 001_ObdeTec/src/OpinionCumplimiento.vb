@@ -48,7 +48,10 @@ Public NotInheritable Class OpinionCumplimiento
 
             End With
         Catch ex As Exception
-            tran.Rollback()
+            Try
+                tran.Rollback()
+            Catch
+            End Try
             conexion.Close()
             Throw ex
         End Try
@@ -89,7 +92,10 @@ Public NotInheritable Class OpinionCumplimiento
 
             End With
         Catch ex As Exception
-            tran.Rollback()
+            Try
+                tran.Rollback()
+            Catch
+            End Try
             conexion.Close()
             Throw ex
         End Try
@@ -123,7 +129,10 @@ Public NotInheritable Class OpinionCumplimiento
 
             End With
         Catch ex As Exception
-            tran.Rollback()
+            Try
+                tran.Rollback()
+            Catch
+            End Try
             conexion.Close()
             Throw ex
         End Try

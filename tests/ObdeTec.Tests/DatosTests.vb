@@ -107,6 +107,11 @@ Public Class DatosTests
         Assert.Contains("12 o 13 caracteres", ex.Message)
         Assert.Equal(ConnectionState.Closed, ConexionBD.conexion.State)
         Assert.Equal(1, ConstanciaFiscalSAT.Obtener(emp, Date.Today, Date.Today.AddDays(1)).Rows.Count)
+
+        ' The update refuses the same RFC and leaves the stored row as it was.
+        ex = Assert.Throws(Of Exception)(Sub() ConstanciaFiscalSAT.ModificarConstanciaFiscal(id, "CDMX", "EMP010101AB", RazonSocial:="Otra SA"))
+        Assert.Contains("12 o 13 caracteres", ex.Message)
+        Assert.Equal("EMP010101AB1", ConstanciaFiscalSAT.ObtenerPorIdConstancia(id).Rows(0)("RFC"))
     End Sub
 
     <Fact>
