@@ -19,7 +19,8 @@ Public Class frmPrincipal
     Dim sr As New SerRegBibliotecaDig.RegistroBibliotecaDigSoapClient
     ''' <summary>
     ''' Set to True only after the first pass has armed the timer. Later passes just process files.
-    ''' Detener resets it so that the next Iniciar arms the timer again.
+    ''' Detener or a rejected licence resets it so that polling stops and the next Iniciar arms the
+    ''' timer again.
     ''' </summary>
     Protected Friend bandTimer As Boolean = False
     Dim bandCFDI As Boolean = False
