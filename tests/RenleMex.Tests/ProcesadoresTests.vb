@@ -286,21 +286,22 @@ Public Class ProcesadoresTests
 
     <Fact>
     Public Sub UnPdfSinSusDatos_NoSeRegistraNiSeMueve()
-        Dim carpeta = Entrada()
+        Dim carpetas = {Entrada(), Entrada()}
         Dim nombres = {"OP", "DIOT", "ADyP", "DyP", "AR", "const_fiscal"}.Select(Function(x) x & Guid.NewGuid().ToString("N") & ".pdf").ToArray()
         For Each n In nombres
-            CrearPdf(Path.Combine(carpeta, n), "Documento sin datos")
+            CrearPdf(Path.Combine(carpetas(0), n), "Documento sin datos")
+            CrearPdf(Path.Combine(carpetas(1), n), "Documento sin datos")
         Next
         Dim procesadores As Func(Of String(), String, Boolean, Boolean, Boolean, String, Action(Of ProgresoProcesamiento), String)() = {
             AddressOf OpinionCumplimiento.ProcesarOpinionesCumplimiento, AddressOf DIOT.ProcesarDIOTs, AddressOf Anuales.ProcesaAnuales,
             AddressOf DefinitivosOProvisionales.ProcesaDyP, AddressOf ContabilidadElectronica.ProcesarAcuses, AddressOf ConstanciaFiscalSAT.ProcesaConstanciaFiscalSAT}
 
-        For Each p In procesadores
-            p({carpeta}, "0", False, True, True, _proces, AddressOf Progreso)
-        Next
+        Dim resultados = procesadores.Select(Function(p) p(carpetas, "0", False, True, True, _proces, AddressOf Progreso)).ToArray()
 
-        Assert.All(nombres, Sub(n) Assert.True(File.Exists(Path.Combine(carpeta, n)), n))
+        Assert.All(nombres, Sub(n) Assert.True(File.Exists(Path.Combine(carpetas(1), n)), n))
         Assert.Empty(Directory.GetFiles(_proces))
+        ' Both folders are read before DyP reports its totals.
+        Assert.Equal("Archivos procesados con éxito: 0. Archivos procesados con errores: 2", resultados(3))
     End Sub
 
     <Theory>
