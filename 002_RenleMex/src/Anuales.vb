@@ -85,9 +85,9 @@ Public Class Anuales
                             If bandProces = True Then
                                 ' The copy keeps the file's path below the input folder, whose
                                 ' folders are created. A copy from an earlier run is overwritten.
-                                Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(RutaProces, rutaRelativa)))
+                                Directory.CreateDirectory(RutaProces)
                                 If Directory.Exists(RutaProces) Then
-                                    File.Copy(archivoPDFFirma, Path.Combine(RutaProces, rutaRelativa), True)
+                                    UtileriasDocumentos.copiarAProcesados(archivoPDFFirma, RutaProces, rutaRelativa)
                                 End If
                             End If
 

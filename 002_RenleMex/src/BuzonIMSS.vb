@@ -73,8 +73,7 @@ Public Class BuzonIMSS
                                 ' folders are created. A copy that still fails lands in the Catch
                                 ' and the file is counted as an error only; the delete is skipped,
                                 ' so the file is picked up again next run.
-                                Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(RutaProces, rutaRelativa)))
-                                File.Copy(archivoTXT, Path.Combine(RutaProces, rutaRelativa), True)
+                                UtileriasDocumentos.copiarAProcesados(archivoTXT, RutaProces, rutaRelativa)
                             End If
 
                             If Borrado = True Then

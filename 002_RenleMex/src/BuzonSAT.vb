@@ -76,8 +76,7 @@ Public Class BuzonSAT
                             ' input folder, so equal names from different subfolders stay apart;
                             ' True overwrites the copy of an earlier run.
                             If BandProces Then
-                                Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(RutaProces, rutaRelativa)))
-                                File.Copy(archivoTXT, Path.Combine(RutaProces, rutaRelativa), True)
+                                UtileriasDocumentos.copiarAProcesados(archivoTXT, RutaProces, rutaRelativa)
                             End If
                             ' Elimina el archivo fuente si es necesario
                             If Borrado Then

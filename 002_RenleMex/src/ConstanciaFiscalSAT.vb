@@ -68,9 +68,9 @@ Public Class ConstanciaFiscalSAT
                                     ' The backup keeps the file's path below the input folder,
                                     ' whose folders are created, so a same-named file from another
                                     ' subfolder does not replace it.
-                                    IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(IO.Path.Combine(RutaProces, rutaRelativa)))
+                                    IO.Directory.CreateDirectory(RutaProces)
                                     If IO.Directory.Exists(RutaProces) Then
-                                        IO.File.Copy(archivo, IO.Path.Combine(RutaProces, rutaRelativa), True)
+                                        UtileriasDocumentos.copiarAProcesados(archivo, RutaProces, rutaRelativa)
                                     End If
                                 End If
                                 ' Delete comes after the copy so that, with both flags set, the

@@ -80,8 +80,7 @@ Public Class ContabilidadElectronica
                                 ' folders are created. If the copy still throws, the file counts
                                 ' only as an error and is not deleted, though it was already
                                 ' registered and uploaded.
-                                IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(IO.Path.Combine(RutaProces, rutaRelativa)))
-                                IO.File.Copy(archivo, IO.Path.Combine(RutaProces, rutaRelativa), True)
+                                UtileriasDocumentos.copiarAProcesados(archivo, RutaProces, rutaRelativa)
                             End If
 
 

@@ -68,8 +68,7 @@ Public Class DIOT
                                 ' The copy keeps the file's path below the input folder. A copy
                                 ' failure reaches the Catch, so the file counts only as an error
                                 ' and is not deleted.
-                                Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(RutaProces, rutaRelativa)))
-                                File.Copy(archivo, Path.Combine(RutaProces, rutaRelativa), True)
+                                UtileriasDocumentos.copiarAProcesados(archivo, RutaProces, rutaRelativa)
                             End If
                             If Borrado Then
                                 ' The delete runs only after the copy has succeeded.

@@ -63,9 +63,9 @@ Public Class DefinitivosOProvisionales
                             If bandProcess Then
                                 ' The copy keeps the file's path below the input folder, whose
                                 ' folders are created. An existing copy is overwritten.
-                                Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(rutaProces, rutaRelativa)))
+                                Directory.CreateDirectory(rutaProces)
                                 If Directory.Exists(rutaProces) Then
-                                    File.Copy(archivo, Path.Combine(rutaProces, rutaRelativa), True)
+                                    UtileriasDocumentos.copiarAProcesados(archivo, rutaProces, rutaRelativa)
                                 End If
                             End If
                             ' The delete runs after the copy, so the original is copied before it

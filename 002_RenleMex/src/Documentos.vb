@@ -771,8 +771,7 @@ Public Class Documentos
                             If BandProces = True Then
                                 ' Copies keep their path below the input folder, so same-named
                                 ' files from different subfolders stay apart.
-                                Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(RutaProces, nombreArchivo)))
-                                File.Copy(archivoTXT, Path.Combine(RutaProces, nombreArchivo), True)
+                                UtileriasDocumentos.copiarAProcesados(archivoTXT, RutaProces, nombreArchivo)
                             End If
                             If borrado = True Then
                                 File.Delete(archivoTXT)

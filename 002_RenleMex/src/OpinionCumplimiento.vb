@@ -65,8 +65,7 @@ Public Class OpinionCumplimiento
                             ' The copy runs before the delete and keeps the file's path below
                             ' the input folder; a copy from an earlier run is overwritten.
                             If BandProces Then
-                                Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(RutaProces, rutaRelativa)))
-                                File.Copy(archivoPDF, Path.Combine(RutaProces, rutaRelativa), True)
+                                UtileriasDocumentos.copiarAProcesados(archivoPDF, RutaProces, rutaRelativa)
                             End If
                             If Borrado Then
                                 File.Delete(archivoPDF)

@@ -3,6 +3,16 @@ Imports ObdeTec
 
 Public Class UtileriasDocumentos
     ''' <summary>
+    ''' Copies rutaOrigen into RutaProces under its path below the input folder (rutaRelativa),
+    ''' creating the folders it needs; a copy from an earlier run is overwritten.
+    ''' </summary>
+    Public Shared Sub copiarAProcesados(rutaOrigen As String, RutaProces As String, rutaRelativa As String)
+        Dim destino As String = IO.Path.Combine(RutaProces, rutaRelativa)
+        IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(destino))
+        IO.File.Copy(rutaOrigen, destino, True)
+    End Sub
+
+    ''' <summary>
     ''' Uploads a local file to rutaDestino and creates each missing folder level first. The
     ''' "Ftp" app setting picks the backend: a value starting with "ftp:" in any case uses FTP
     ''' at that address, and any other value uses the HTTP file API. GetValue throws when the
