@@ -19,7 +19,7 @@ Namespace wsBuzonIMSS
 
     ''' <summary>
     ''' Each operation gets its own delegate so that its args type can carry that operation's own
-    ''' result. The IMSS mailbox declares only delete and modify completions, with no add.
+    ''' result. The IMSS add completion stands in wsBuzonIMSS/CompletedEventHandlers.vb.
     ''' </summary>
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9221.0")>
     Public Delegate Sub ModificarBuzonIMSSCompletedEventHandler(ByVal sender As Object, ByVal e As ModificarBuzonIMSSCompletedEventArgs)
@@ -29,8 +29,7 @@ End Namespace
 Namespace wsBuzonSAT
 
     ''' <summary>
-    ''' The SAT mailbox declares add, delete and modify completions, one more than the IMSS mailbox
-    ''' above.
+    ''' The SAT mailbox declares add, delete and modify completions.
     ''' </summary>
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.9221.0")>
     Public Delegate Sub AgregarBuzonSATCompletedEventHandler(ByVal sender As Object, ByVal e As AgregarBuzonSATCompletedEventArgs)
