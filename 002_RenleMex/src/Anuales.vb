@@ -179,7 +179,7 @@ Public Class Anuales
             ' The lookbehind applies to every alternative. "Del Ejercicio" is last so the longer
             ' phrases starting with it win at the same position.
             Dim resultadoperiododeclara As Match = Regex.Match(input, "(?<=Período de la declaración: )(Del Ejercicio por Liquidación|Del Ejercicio por Terminación Anticipada|Última del ejercicio por liquidación|Liquidación por cambio de residencia|Del Ejercicio)")
-            Dim peiodo As String = resultadoperiododeclara.Value
+            Dim periodo As String = resultadoperiododeclara.Value
 
             Dim resultadofechavencimiento As Match = Regex.Match(input, "(?<=Vencimiento Obligación: )\d{1,2}/\d{1,2}/\d{4}")
             Dim fechavencimiento As String = resultadofechavencimiento.Value
@@ -201,8 +201,8 @@ Public Class Anuales
             ' Without wildcards Like acts as an equality test. For a complementary return, the
             ' first parenthesised text in the document, parentheses included, becomes TipoOpinion.
             If tipodeclaracion Like "Complementaria" Then
-                Dim resultodatosreferencias = Regex.Match(input, "\(([^\)]+)\)")
-                TipoOpinion = resultodatosreferencias.Value
+                Dim resultadodatosreferencias = Regex.Match(input, "\(([^\)]+)\)")
+                TipoOpinion = resultadodatosreferencias.Value
             End If
 
             ' The first date followed by hh:mm is taken as the filing date.
@@ -218,11 +218,11 @@ Public Class Anuales
             Dim counter As Integer = 1
             Dim lConceptos As New List(Of String)
             While (counter >= 1)
-                Dim resultConceptoDePAgo As Match = Regex.Match(input, "(?<=Concepto de pago " & counter & ": )[\/ÉéA-Za-z0-9\t\f\cK ]+")
+                Dim resultConceptoDePago As Match = Regex.Match(input, "(?<=Concepto de pago " & counter & ": )[\/ÉéA-Za-z0-9\t\f\cK ]+")
                 Dim resultConceptoPresentado As Match = Regex.Match(input, "(?<=Concepto presentado " & counter & ": )[\/ÉéA-Za-z0-9\t\f\cK ]+")
 
-                If resultConceptoDePAgo.Success = True Then
-                    concepto = resultConceptoDePAgo.Value
+                If resultConceptoDePago.Success = True Then
+                    concepto = resultConceptoDePago.Value
 
                     ' Falls back to "A cargo:" only when no "Impuesto a cargo:" appears anywhere.
                     Dim resultadoImpuestoACargo As MatchCollection = Regex.Matches(input, "(?<=Impuesto a cargo:[\n\t\f\cK ]?)[+-]?\d+(,\d{3})*(\.\d+)?")
@@ -266,7 +266,7 @@ Public Class Anuales
 
             Dim ReceptorId As Integer = sr.ExisteRFCReceptor(IdEmpresa, rfc)
             Dim wsDyPAnuales As New wsDyPAnuales.DyPAnuales()
-            Dim result = wsDyPAnuales.AgregarAnual(rfc, ReceptorId, razonsocial, ejercicio, TipoOpinion, peiodo, numeroope, tipodeclaracion, fechapresenta, fechavencimiento,
+            Dim result = wsDyPAnuales.AgregarAnual(rfc, ReceptorId, razonsocial, ejercicio, TipoOpinion, periodo, numeroope, tipodeclaracion, fechapresenta, fechavencimiento,
                                                     lineadecaptura, Convert.ToDecimal(importetotalapagar), lConceptos.ToArray(), Path.GetFileName(rutaArchivo))
             Dim entero As Integer
             ' A numeric reply means the record was inserted. Any other reply is logged as the

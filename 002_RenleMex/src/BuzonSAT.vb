@@ -135,7 +135,7 @@ Public Class BuzonSAT
     End Function
     Public Shared Function ProcesarBuzonSAT(rutaArchivo As String, IdEmpresa As String) As Boolean
         Dim rutaTxt As String = rutaArchivo
-        Dim bBien As Boolean = True
+        Dim exitoso As Boolean = True
         Try
             Dim records = TxtNotificacionesParser.ParseNotificacionesFile(rutaTxt)
             ' The receiving company comes only from the first record's RFC and is applied to
@@ -175,12 +175,12 @@ Public Class BuzonSAT
             UtileriasDocumentos.copiarArchivoFTP(rutaTxt, records(0).Rfc & "/BuzonSAT/" & nombreArchivo, CInt(IdEmpresa))
 
         Catch ex As Exception
-            bBien = False
+            exitoso = False
             Console.WriteLine("Error al extraer texto del TXT: " & ex.Message)
             Utilerias.RegistrarError("Error al extraer texto del TXT: " & Path.GetFileName(rutaTxt) & " " & ex.Message)
         End Try
 
-        Return bBien
+        Return exitoso
     End Function
 
 

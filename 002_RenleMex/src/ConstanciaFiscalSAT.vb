@@ -23,8 +23,8 @@ Public Class ConstanciaFiscalSAT
         ' Returns the success text, the error text for a missing folder, or an empty string after
         ' an unexpected general failure.
         Dim resultado As String
-        Dim nUnIf As Integer = 0 'Contador de archivos procesados con éxito.
-        Dim nUnEf As Integer = 0 'Contador de archivos con error.
+        Dim archivosProcesados As Integer = 0 'Contador de archivos procesados con éxito.
+        Dim archivosConError As Integer = 0 'Contador de archivos con error.
         Dim progreso As New ProgresoProcesamiento()
         Try
             ' An empty list is only logged; the loop below then runs zero times and the success
@@ -78,15 +78,15 @@ Public Class ConstanciaFiscalSAT
                                 If borrado = True Then
                                     IO.File.Delete(archivo)
                                 End If
-                                nUnIf += 1
+                                archivosProcesados += 1
                             Else
-                                nUnEf += 1
+                                archivosConError += 1
                                 Utilerias.RegistrarError("No se logro extraer el texto del PDF:" & IO.Path.GetFileName(archivo))
                             End If
                         Catch ex As Exception
                             ' A failure on one file is counted and logged, and the loop moves on
                             ' to the next file.
-                            nUnEf += 1
+                            archivosConError += 1
                             If reportarProgreso IsNot Nothing Then
                                 progreso.Errores = New String() {ex.Message}
                                 reportarProgreso(progreso)
@@ -239,9 +239,9 @@ Public Class ConstanciaFiscalSAT
             'Obtenemos Id del receptor
             Dim idReceptor As Integer = sr.ExisteRFCReceptor(CInt(IdEmpresa), rfc)
             'Insertar la constancia fiscal.
-            Dim cfs As wsConstanciaFiscalSAT.ConstanciaFiscalSAT = New wsConstanciaFiscalSAT.ConstanciaFiscalSAT
+            Dim wsConstancia As wsConstanciaFiscalSAT.ConstanciaFiscalSAT = New wsConstanciaFiscalSAT.ConstanciaFiscalSAT
             Dim respuesta As Integer
-            respuesta = cfs.AgregarConstancia(lugarFechaEmision, rfc, curp, nombre, primerApellido, segundoApellido, denominacionRazonSocial, regimenCapital, nombreComercial, fechaInicioOperaciones, estatusPadron, fechaUltimoCambioEstado,
+            respuesta = wsConstancia.AgregarConstancia(lugarFechaEmision, rfc, curp, nombre, primerApellido, segundoApellido, denominacionRazonSocial, regimenCapital, nombreComercial, fechaInicioOperaciones, estatusPadron, fechaUltimoCambioEstado,
                                                      codigoPostal, tipoVialidad, nombreVialidad, numeroExterior, numeroInterior, nombreColonia, localidad, municipio, entidadFederativa, entreCalle, yCalle,
                                                      actividadesEconomicas, regimenesSociedad, idReceptor, 0)
             Dim numeroRespuesta As Integer = 0
@@ -250,10 +250,10 @@ Public Class ConstanciaFiscalSAT
                 If numeroRespuesta > 0 Then
                     Utilerias.RegistrarEvento("PDF de constancia fiscal procesado:" & IO.Path.GetFileName(rutaArchivo))
                     'Copiamos al servidor FTP registrado.
-                    Dim archivoHTPP As String
-                    archivoHTPP = IO.Path.GetFileName(rutaArchivo)
+                    Dim nombreArchivo As String
+                    nombreArchivo = IO.Path.GetFileName(rutaArchivo)
                     ' Remote path is "{rfc}/constancia_fiscal/{file name}".
-                    UtileriasDocumentos.copiarArchivoFTP(rutaArchivo, rfc & "/constancia_fiscal/" & archivoHTPP, CInt(IdEmpresa))
+                    UtileriasDocumentos.copiarArchivoFTP(rutaArchivo, rfc & "/constancia_fiscal/" & nombreArchivo, CInt(IdEmpresa))
                 Else
                     Utilerias.RegistrarError("No se logro insertar documento:" & IO.Path.GetFileName(rutaArchivo) & CStr(respuesta))
                     texto = ""

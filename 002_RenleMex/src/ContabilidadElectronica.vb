@@ -241,21 +241,21 @@ Public Class ContabilidadElectronica
             Dim idReceptor As Integer = sr.ExisteRFCReceptor(CInt(IdEmpresa), rfc)
 
             ' Guardar los datos extraídos en la base de datos mediante un servicio web.
-            Dim cdb As wsAcusesContabilidadElectronica.AcusesContabilidadElectronica = New wsAcusesContabilidadElectronica.AcusesContabilidadElectronica
+            Dim wsAcuses As wsAcusesContabilidadElectronica.AcusesContabilidadElectronica = New wsAcusesContabilidadElectronica.AcusesContabilidadElectronica
             Dim respuesta As Integer
             ' Empty dates go as DateTime.MinValue; others go through DateTime.Parse with the
             ' current culture, and an unreadable date throws, skipping registration and upload.
-            respuesta = cdb.AgregarAcuse(documento, folio, If(String.IsNullOrEmpty(fechaHoraAceptacion), DateTime.MinValue, DateTime.Parse(fechaHoraAceptacion)), If(String.IsNullOrEmpty(fechaHoraRecepcion), DateTime.MinValue, DateTime.Parse(fechaHoraRecepcion)), rfc, periodoInicioVigencia, periodo, archivoZip, tipoArchivo, idReceptor,
+            respuesta = wsAcuses.AgregarAcuse(documento, folio, If(String.IsNullOrEmpty(fechaHoraAceptacion), DateTime.MinValue, DateTime.Parse(fechaHoraAceptacion)), If(String.IsNullOrEmpty(fechaHoraRecepcion), DateTime.MinValue, DateTime.Parse(fechaHoraRecepcion)), rfc, periodoInicioVigencia, periodo, archivoZip, tipoArchivo, idReceptor,
                                                      tipoEnvio, motivo, estatus, noSerieCertificadoSAT, If(String.IsNullOrEmpty(fechaHoraCertificacion), DateTime.MinValue, DateTime.Parse(fechaHoraCertificacion)), cadenaOriginalSAT, selloSAT, 0, IO.Path.GetFileName(rutaArchivo))
 
             ' Any non-zero reply counts as success here, negative included.
             If respuesta <> 0 Then
                 Utilerias.RegistrarEvento("PDF de Contabilidad Electrónica procesado: " & IO.Path.GetFileName(rutaArchivo))
                 'Copiamos al servidor FTP registrado.
-                Dim archivoHTPP As String
-                archivoHTPP = IO.Path.GetFileName(rutaArchivo)
+                Dim nombreArchivo As String
+                nombreArchivo = IO.Path.GetFileName(rutaArchivo)
                 ' Remote path is "{rfc}/ContabilidadElectronica/{file name}".
-                UtileriasDocumentos.copiarArchivoFTP(rutaArchivo, rfc & "/ContabilidadElectronica/" & archivoHTPP, CInt(IdEmpresa))
+                UtileriasDocumentos.copiarArchivoFTP(rutaArchivo, rfc & "/ContabilidadElectronica/" & nombreArchivo, CInt(IdEmpresa))
             Else
                 Utilerias.RegistrarError("No se logró procesar el PDF de Contabilidad Electrónica: " & IO.Path.GetFileName(rutaArchivo))
                 texto = ""

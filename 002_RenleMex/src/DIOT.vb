@@ -34,24 +34,24 @@ Public Class DIOT
                     ' discarded.
                     Return "Error: La ruta especificada no existe: " & rutaEntrada
                 End If
-                Dim archivosXML As String()
+                Dim archivosPDF As String()
                 If ProcesarSubdirectorios Then
-                    archivosXML = Directory.GetFiles(rutaEntrada, "DIOT*.pdf", SearchOption.AllDirectories)
+                    archivosPDF = Directory.GetFiles(rutaEntrada, "DIOT*.pdf", SearchOption.AllDirectories)
                 Else
-                    archivosXML = Directory.GetFiles(rutaEntrada, "DIOT*.pdf", SearchOption.TopDirectoryOnly)
+                    archivosPDF = Directory.GetFiles(rutaEntrada, "DIOT*.pdf", SearchOption.TopDirectoryOnly)
                 End If
-                If archivosXML.Length = 0 Then
+                If archivosPDF.Length = 0 Then
                     ' The message mentions subdirectories even when only the top folder was
                     ' searched.
                     Utilerias.RegistrarEvento("No se encontraron archivos PDF con prefijo 'DIOT' en la ruta: " & rutaEntrada & " (incluyendo subdirectorios)")
                     Continue For
                 End If
-                Console.WriteLine("Se encontraron " & archivosXML.Length & " archivos PDF con prefijo 'DIOT' (incluyendo subdirectorios)")
+                Console.WriteLine("Se encontraron " & archivosPDF.Length & " archivos PDF con prefijo 'DIOT' (incluyendo subdirectorios)")
                 sb.AppendLine("Procesando archivos PDF con prefijo 'DIOT' (incluyendo subdirectorios)...")
                 sb.AppendLine("Ruta base: " & rutaEntrada)
-                sb.AppendLine("Total de archivos encontrados: " & archivosXML.Length)
+                sb.AppendLine("Total de archivos encontrados: " & archivosPDF.Length)
                 sb.AppendLine("----------------------------------------")
-                For Each archivo As String In archivosXML
+                For Each archivo As String In archivosPDF
                     Try
                         ' Obtener la ruta relativa para mostrar en el log
                         Dim rutaRelativa As String = archivo.Replace(rutaEntrada, "").TrimStart("\"c, "/"c)
@@ -92,8 +92,8 @@ Public Class DIOT
                     End Try
                     If reportarProgreso IsNot Nothing Then
                         progreso.RutaActual = archivo
-                        progreso.Archivos = archivosXML
-                        progreso.TotalArchivos = archivosXML.Length
+                        progreso.Archivos = archivosPDF
+                        progreso.TotalArchivos = archivosPDF.Length
                         reportarProgreso(progreso)
                         progreso.Errores = Array.Empty(Of String)()
                     End If

@@ -37,19 +37,19 @@ Public Class DefinitivosOProvisionales
                     ' A missing folder ends the whole run, including the folders after it.
                     Return ("Error: La ruta especificada no existe: " & rutaEntrada)
                 End If
-                Dim archivosXML As String()
+                Dim archivosPDF As String()
                 If ProcesarSubdirectorios Then
-                    archivosXML = Directory.GetFiles(rutaEntrada, "DyP*.pdf", SearchOption.AllDirectories)
+                    archivosPDF = Directory.GetFiles(rutaEntrada, "DyP*.pdf", SearchOption.AllDirectories)
                 Else
-                    archivosXML = Directory.GetFiles(rutaEntrada, "DyP*.pdf", SearchOption.TopDirectoryOnly)
+                    archivosPDF = Directory.GetFiles(rutaEntrada, "DyP*.pdf", SearchOption.TopDirectoryOnly)
                 End If
-                If archivosXML.Length = 0 Then
+                If archivosPDF.Length = 0 Then
                     Utilerias.RegistrarEvento("No se encontraron archivos PDF con prefijo 'DyP' en la ruta: " & rutaEntrada & " (incluyendo subdirectorios)")
                     Continue For
                 End If
                 Utilerias.RegistrarEvento("Procesando la ruta: " & rutaEntrada)
-                Dim total As Integer = archivosXML.Count
-                For Each archivo As String In archivosXML
+                Dim total As Integer = archivosPDF.Count
+                For Each archivo As String In archivosPDF
                     Try
 
                         Dim rutaRelativa As String = archivo.Replace(rutaEntrada, "").TrimStart("\"c, "/"c)
@@ -92,8 +92,8 @@ Public Class DefinitivosOProvisionales
                     ' carry the last error message.
                     If reportarProgreso IsNot Nothing Then
                         progreso.RutaActual = archivo
-                        progreso.Archivos = archivosXML
-                        progreso.TotalArchivos = archivosXML.Length
+                        progreso.Archivos = archivosPDF
+                        progreso.TotalArchivos = archivosPDF.Length
                         reportarProgreso(progreso)
                         progreso.Errores = Array.Empty(Of String)()
                     End If

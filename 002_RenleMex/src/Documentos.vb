@@ -40,7 +40,7 @@ Public Class Documentos
         Dim idx As Integer
         Dim RFC As String
         Dim Ruta As String
-        Dim tFiles() As String
+        Dim subdirectorios() As String
         Dim tFilesPDF() As String
         Dim tFiles_i As String
         Dim tFilesPDF_i As String
@@ -54,13 +54,13 @@ Public Class Documentos
         End If
         'Carpetas
         If fRecursive = True Then
-            tFiles = Directory.GetDirectories(sourceDir)
-            For idx = 0 To tFiles.GetUpperBound(0)
-                LastIndex = tFiles(idx).LastIndexOf("\")
-                RFC = tFiles(idx).Substring(LastIndex + 1, tFiles(idx).Length - (LastIndex + 1))
+            subdirectorios = Directory.GetDirectories(sourceDir)
+            For idx = 0 To subdirectorios.GetUpperBound(0)
+                LastIndex = subdirectorios(idx).LastIndexOf("\")
+                RFC = subdirectorios(idx).Substring(LastIndex + 1, subdirectorios(idx).Length - (LastIndex + 1))
                 ' Subfolders are recursed before the folder-name overrides below, so each child
                 ' gets the caller's ids, not this folder's.
-                Recursive(tFiles(idx), fRecursive, IdEmpresa, IdTipoFactura, IdCentroCostos, IdCentroCostosVenta, IdCentroCostosPagoEmitido, IdCentroCostosPagoRecibido, IdCentroCostosRetencionEmitida, IdCentroCostosRetencionRecibida, licencia, Borrado, BandProces, RutaProces, reportarProgreso)
+                Recursive(subdirectorios(idx), fRecursive, IdEmpresa, IdTipoFactura, IdCentroCostos, IdCentroCostosVenta, IdCentroCostosPagoEmitido, IdCentroCostosPagoRecibido, IdCentroCostosRetencionEmitida, IdCentroCostosRetencionRecibida, licencia, Borrado, BandProces, RutaProces, reportarProgreso)
             Next
         End If
 
@@ -302,7 +302,6 @@ Public Class Documentos
         Dim AnoAprobacion As Integer = 0
         Dim NoCertificado As String
         Dim NoSerie As String
-        Dim Uuid As String
         Dim xmlDoc As XmlDocument
         Dim xmlNodesList As XmlNodeList
         Dim nodes As XmlElement
@@ -329,7 +328,7 @@ Public Class Documentos
 
         Dim TotalIVARetenido As Double
         Dim ISRRetenido As Double
-        Dim TotalImpuestoRetenido As String
+        Dim Uuid As String
         Dim TotalImpuestoTrasladado As Double
         Dim TotalImpuestoRetenidos As Double
 
@@ -459,7 +458,7 @@ Public Class Documentos
         TotalIVATrasladado = 0
         TotalIVARetenido = 0
         ISRRetenido = 0
-        TotalImpuestoRetenido = ""
+        Uuid = ""
         TotalImpuestoTrasladado = 0
         TotalImpuestoRetenidos = 0
 
@@ -474,9 +473,9 @@ Public Class Documentos
         End If
 
         If (ExisteComprobante) Then
-            TotalImpuestoRetenido = xmlDoc.GetElementsByTagName("tfd:TimbreFiscalDigital")(0).Attributes("UUID").Value
+            Uuid = xmlDoc.GetElementsByTagName("tfd:TimbreFiscalDigital")(0).Attributes("UUID").Value
         Else
-            TotalImpuestoRetenido = ""
+            Uuid = ""
         End If
 
         If (impuestosNode IsNot Nothing) Then
@@ -567,7 +566,7 @@ Public Class Documentos
                     End If
 
                     Dim resAgregarfactura As Integer
-                    resAgregarfactura = sr.AgregarFacturaConImpuestos(Folio, IdEmpresa, FechaFac, SubTotal, Total, NoAprobacion, AnoAprobacion, NoCertificado, rfcEmisor, IdReceptor, "Biblioteca/" & rutaFTP1, "Biblioteca/" & rutaFTP2, IdTipoFactura, IdCentroCostos, NoSerie, TotalIVATrasladado, TotalIVARetenido, ISRRetenido, Moneda, TotalImpuestoRetenido, TotalImpuestoRetenidos, TotalImpuestoTrasladado, ListaConceptos.ToArray(), MetodoPago, NumCtaPago, RegimenFiscalProveedor, TipoDeComprobante)
+                    resAgregarfactura = sr.AgregarFacturaConImpuestos(Folio, IdEmpresa, FechaFac, SubTotal, Total, NoAprobacion, AnoAprobacion, NoCertificado, rfcEmisor, IdReceptor, "Biblioteca/" & rutaFTP1, "Biblioteca/" & rutaFTP2, IdTipoFactura, IdCentroCostos, NoSerie, TotalIVATrasladado, TotalIVARetenido, ISRRetenido, Moneda, Uuid, TotalImpuestoRetenidos, TotalImpuestoTrasladado, ListaConceptos.ToArray(), MetodoPago, NumCtaPago, RegimenFiscalProveedor, TipoDeComprobante)
 
                     If Borrado Then
                         objFile.Delete()
@@ -615,7 +614,7 @@ Public Class Documentos
                     End If
 
                     Dim resAgregarfactura As Integer
-                    resAgregarfactura = sr.AgregarFacturaConImpuestos(Folio, IdEmpresa, FechaFac, SubTotal, Total, NoAprobacion, AnoAprobacion, NoCertificado, rfcEmisor, IdReceptor, "Biblioteca/" & rutaFTP1, "", IdTipoFactura, IdCentroCostos, NoSerie, TotalIVATrasladado, TotalIVARetenido, ISRRetenido, Moneda, TotalImpuestoRetenido, TotalImpuestoRetenidos, TotalImpuestoTrasladado, ListaConceptos.ToArray(), MetodoPago, NumCtaPago, RegimenFiscalProveedor, TipoDeComprobante)
+                    resAgregarfactura = sr.AgregarFacturaConImpuestos(Folio, IdEmpresa, FechaFac, SubTotal, Total, NoAprobacion, AnoAprobacion, NoCertificado, rfcEmisor, IdReceptor, "Biblioteca/" & rutaFTP1, "", IdTipoFactura, IdCentroCostos, NoSerie, TotalIVATrasladado, TotalIVARetenido, ISRRetenido, Moneda, Uuid, TotalImpuestoRetenidos, TotalImpuestoTrasladado, ListaConceptos.ToArray(), MetodoPago, NumCtaPago, RegimenFiscalProveedor, TipoDeComprobante)
 
                     If Borrado Then
                         objFile.Delete()
@@ -730,10 +729,10 @@ Public Class Documentos
                     Try
                         ' Display name only: the root path is removed and leading separators
                         ' trimmed.
-                        Dim nombreArchivo As String = archivoTXT.Replace(rutaEntrada, "").TrimStart("\"c, "/"c)
+                        Dim rutaRelativa As String = archivoTXT.Replace(rutaEntrada, "").TrimStart("\"c, "/"c)
 
-                        Console.WriteLine("Procesando: " & nombreArchivo)
-                        resumen.AppendLine("Archivo: " & nombreArchivo)
+                        Console.WriteLine("Procesando: " & rutaRelativa)
+                        resumen.AppendLine("Archivo: " & rutaRelativa)
                         resumen.AppendLine("Ruta completa: " & archivoTXT)
 
                         Dim carpetaPadre As String = System.IO.Path.GetFileName(System.IO.Path.GetDirectoryName(archivoTXT))
@@ -754,8 +753,8 @@ Public Class Documentos
                                     Dim FCancelacion As String = If(String.IsNullOrWhiteSpace(oMetadata("FechaCancelacion").Trim()), "", oMetadata("FechaCancelacion").Trim())
 
                                     Dim MetadataService As New wsMetadata.Metadata()
-                                    Dim Idr As Integer = 0
-                                    Idr = MetadataService.ActualizarEstatusFacturaMetadata(oMetadata("Uuid"), Estatus, FCancelacion)
+                                    Dim idActualizado As Integer = 0
+                                    idActualizado = MetadataService.ActualizarEstatusFacturaMetadata(oMetadata("Uuid"), Estatus, FCancelacion)
 
                                     ' Counted once per metadata row, not once per file.
                                     archivosProcesados += 1
@@ -771,7 +770,7 @@ Public Class Documentos
                             If BandProces = True Then
                                 ' Copies keep their path below the input folder, so same-named
                                 ' files from different subfolders stay apart.
-                                UtileriasDocumentos.copiarAProcesados(archivoTXT, RutaProces, nombreArchivo)
+                                UtileriasDocumentos.copiarAProcesados(archivoTXT, RutaProces, rutaRelativa)
                             End If
                             If borrado = True Then
                                 File.Delete(archivoTXT)

@@ -59,9 +59,9 @@ Public Class OpinionCumplimiento
                         ' its own errors and returns "" when the fields, date, registration or
                         ' upload fail, as for a PDF with no extractable text or one that cannot
                         ' be opened; such a file counts as an error and stays in place.
-                        Dim idText As String = ProcesarOpinionCumplimiento(archivoPDF, IdEmpresa)
+                        Dim textoExtraido As String = ProcesarOpinionCumplimiento(archivoPDF, IdEmpresa)
 
-                        If Not String.IsNullOrEmpty(idText) Then
+                        If Not String.IsNullOrEmpty(textoExtraido) Then
                             ' The copy runs before the delete and keeps the file's path below
                             ' the input folder; a copy from an earlier run is overwritten.
                             If BandProces Then
@@ -172,7 +172,7 @@ Public Class OpinionCumplimiento
 
             ' Insertar en la base de datos
             Dim idrfc = sr.ExisteRFCReceptor(CInt(IdEmpresa), rfc)
-            Dim obj As New wsOpinionCumplimiento.OpinionCumplimiento
+            Dim wsOpinion As New wsOpinionCumplimiento.OpinionCumplimiento
             Dim fechaEmisionParsed As Date
             ' For example, "5 de marzo de 2024 a las 14:30 horas" parses with es-MX month
             ' names to 2024-03-05 14:30. The regex requires a two-digit hour, which matches
@@ -188,7 +188,7 @@ Public Class OpinionCumplimiento
             End If
             ' Id 0 is always sent. idrfc comes from ExisteRFCReceptor using the RFC extracted
             ' above.
-            Dim idtexto = obj.AgregarOpinionCumplimiento(0, rfc, Nombre, sentido, fechaEmisionParsed, encabezado, obligacion, folio, idrfc, Path.GetFileName(rutaArchivo))
+            Dim idtexto = wsOpinion.AgregarOpinionCumplimiento(0, rfc, Nombre, sentido, fechaEmisionParsed, encabezado, obligacion, folio, idrfc, Path.GetFileName(rutaArchivo))
 
             ' A zero id means nothing was stored: the file is neither logged nor uploaded.
             If idtexto = 0 Then

@@ -25,16 +25,16 @@ Public Class UtileriasDocumentos
         Dim url As String = "biblioteca"
 
         ' Crear gestor de FTP o HTTP
-        Dim FtpMnger As FileManager = New FtpManager(FileManagerPropierties.FtpBase, FileManagerPropierties.FtpUser,
+        Dim gestorArchivos As FileManager = New FtpManager(FileManagerPropierties.FtpBase, FileManagerPropierties.FtpUser,
                                                      FileManagerPropierties.FtpPassword)
 
         ' Both branches replace the manager built above, so that one is never used for
         ' transfers.
         If strFtpSetting.ToLower().StartsWith("ftp:") Then
-            FtpMnger = New FtpManager(strFtpSetting, FileManagerPropierties.FtpUser, FileManagerPropierties.FtpPassword)
+            gestorArchivos = New FtpManager(strFtpSetting, FileManagerPropierties.FtpUser, FileManagerPropierties.FtpPassword)
         Else
 
-            FtpMnger = New HttpFileApiManager(FileManagerPropierties.FtpBase, Apikey, IdEmpresa, url)
+            gestorArchivos = New HttpFileApiManager(FileManagerPropierties.FtpBase, Apikey, IdEmpresa, url)
         End If
 
         ' Procesar carpeta destino (rutaDestino puede contener archivos, se sobrescriben)
@@ -79,9 +79,9 @@ Public Class UtileriasDocumentos
                 Else
                     rutaParcial = rutaParcial & "/" & carpeta
                 End If
-                If Not FtpMnger.existeDirectorio(rutaParcial) Then
+                If Not gestorArchivos.existeDirectorio(rutaParcial) Then
                     Try
-                        FtpMnger.crearDirectorio(rutaParcial)
+                        gestorArchivos.crearDirectorio(rutaParcial)
                     Catch ex As System.Net.WebException
                         ' An FTP "action not taken, file unavailable" reply is ignored and the
                         ' loop goes on. Other failures, including those with no reply, are
@@ -100,7 +100,7 @@ Public Class UtileriasDocumentos
             ' Any upload failure is rethrown as a plain Exception that carries the full
             ' original exception text. The HTTP file API takes the target folder and keeps the
             ' local file name; FTP takes the whole remote path.
-            FtpMnger.copiarArchivo(rutaOrigen, If(TypeOf FtpMnger Is HttpFileApiManager, rutaParcial, rutaDestino))
+            gestorArchivos.copiarArchivo(rutaOrigen, If(TypeOf gestorArchivos Is HttpFileApiManager, rutaParcial, rutaDestino))
         Catch ex As Exception
             Throw New Exception("No se pudo copiar el archivo '" & rutaOrigen & "' a '" & rutaDestino & "'. " & ex.ToString())
         End Try

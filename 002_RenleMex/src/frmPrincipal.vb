@@ -30,7 +30,7 @@ Public Class frmPrincipal
     Dim Servicio As System.ServiceProcess.ServiceController = Nothing
     Dim runTime As TimeSpan
 
-    Private Sub Form1_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+    Private Sub frmPrincipal_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
         sr = Nothing
     End Sub
 
@@ -298,7 +298,7 @@ Public Class frmPrincipal
     ''' Loads the saved licence and fills the invoice type and cost-centre lists from the web
     ''' service. On a rejected licence the combos stay unbound.
     ''' </summary>
-    Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub frmPrincipal_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         btnIniciar.Enabled = True
         btnDetener.Enabled = False
 
