@@ -69,7 +69,6 @@ Public Class Anuales
                 End If
 
                 Utilerias.RegistrarEvento("Procesando la ruta: " & rutaEntrada)
-                Dim totalArchivos = archivosPDFFirma.Count()
                 ' Procesar cada archivo PDF
                 For Each archivoPDFFirma As String In archivosPDFFirma
                     Try
@@ -155,7 +154,7 @@ Public Class Anuales
                 End Using
             End Using
 
-            Dim input As String = texto.ToString()
+            Dim input As String = texto
 
 
             ' The name stops at the first character that is not a letter, digit, space or tab,

@@ -134,10 +134,9 @@ Public Class BuzonSAT
         Return resultado.ToString()
     End Function
     Public Shared Function ProcesarBuzonSAT(rutaArchivo As String, IdEmpresa As String) As Boolean
-        Dim rutaTxt As String = rutaArchivo
         Dim exitoso As Boolean = True
         Try
-            Dim records = TxtNotificacionesParser.ParseNotificacionesFile(rutaTxt)
+            Dim records = TxtNotificacionesParser.ParseNotificacionesFile(rutaArchivo)
             ' The receiving company comes only from the first record's RFC and is applied to
             ' every record. A file with no records makes records(0) throw, and a non-numeric
             ' IdEmpresa makes CInt throw. Both end as False.
@@ -156,7 +155,7 @@ Public Class BuzonSAT
                         .FechaHoraAviso = notificacion.FechaNotificacion.Value,
                         .Tipo = If(notificacion.Tipo = "Notificaciones", "Notificado", "Pendiente"),
                         .IdEmpresaReceptora = idreceptor,
-                        .NombreArchivo = Path.GetFileName(rutaTxt)
+                        .NombreArchivo = Path.GetFileName(rutaArchivo)
                         }).ToArray()
 
             Dim resp = wsBuzon.AgregarBuzonSAT(0, Entrada)
@@ -167,17 +166,17 @@ Public Class BuzonSAT
             End If
 
             ' Registrar el evento de procesamiento
-            Dim nombreArchivo As String = Path.GetFileName(rutaTxt)
+            Dim nombreArchivo As String = Path.GetFileName(rutaArchivo)
             ' The event is logged before the upload, so it is recorded even when the upload
             ' then fails.
             Utilerias.RegistrarEvento("TXT de Buzón SAT procesado:" & nombreArchivo)
             'FTP
-            UtileriasDocumentos.copiarArchivoFTP(rutaTxt, records(0).Rfc & "/BuzonSAT/" & nombreArchivo, CInt(IdEmpresa))
+            UtileriasDocumentos.copiarArchivoFTP(rutaArchivo, records(0).Rfc & "/BuzonSAT/" & nombreArchivo, CInt(IdEmpresa))
 
         Catch ex As Exception
             exitoso = False
             Console.WriteLine("Error al extraer texto del TXT: " & ex.Message)
-            Utilerias.RegistrarError("Error al extraer texto del TXT: " & Path.GetFileName(rutaTxt) & " " & ex.Message)
+            Utilerias.RegistrarError("Error al extraer texto del TXT: " & Path.GetFileName(rutaArchivo) & " " & ex.Message)
         End Try
 
         Return exitoso

@@ -51,7 +51,6 @@ Public Class ConstanciaFiscalSAT
                     Continue For
                 Else
                     Utilerias.RegistrarEvento("Procesando la ruta: " & rutaEntrada)
-                    Dim nArchivos As Integer = archivosPDF.Count
                     'Recorrer los archivos PDF.
                     For Each archivo As String In archivosPDF
                         Try
@@ -147,11 +146,10 @@ Public Class ConstanciaFiscalSAT
             End Using
 
             'Obtener la infromacion requerida.
-            Dim cts As String = texto.ToString
             'Lugar y fecha de emisión.
-            Dim lugarFechaEmision As String = Regex.Match(cts, "(?<=Lugar y Fecha de Emisión(\r\n|\r|\n))[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+\n[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
+            Dim lugarFechaEmision As String = Regex.Match(texto, "(?<=Lugar y Fecha de Emisión(\r\n|\r|\n))[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+\n[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
             'RFC.
-            Dim rfc As String = Regex.Match(cts, "\b[A-Z]{3,4}[0-9]{6}[A-Z0-9]{3}\b").Value
+            Dim rfc As String = Regex.Match(texto, "\b[A-Z]{3,4}[0-9]{6}[A-Z0-9]{3}\b").Value
             If rfc = "" Then Throw New FormatException("No se encontró el RFC en el documento PDF")
             '------Receptor------'
             Dim curp As String = ""
@@ -166,23 +164,23 @@ Public Class ConstanciaFiscalSAT
             ' individual, 3+6+3 = 12 for a legal entity.
             If rfc.Length = 13 Then
                 'Persona física.
-                curp = Regex.Match(cts, "(?<=CURP: )[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
+                curp = Regex.Match(texto, "(?<=CURP: )[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
                 ' Name patterns leave out digits and commas, unlike the other fields.
-                nombre = Regex.Match(cts, "(?<=Nombre\(s\): )[A-ZÁÉÍÓÚÑa-záéíóúñ\t\f\cK ]+").Value.Trim
-                primerApellido = Regex.Match(cts, "(?<=Primer Apellido: )[A-ZÁÉÍÓÚÑa-záéíóúñ\t\f\cK ]+").Value.Trim
-                segundoApellido = Regex.Match(cts, "(?<=Segundo Apellido: )[A-ZÁÉÍÓÚÑa-záéíóúñ\t\f\cK ]+").Value.Trim
+                nombre = Regex.Match(texto, "(?<=Nombre\(s\): )[A-ZÁÉÍÓÚÑa-záéíóúñ\t\f\cK ]+").Value.Trim
+                primerApellido = Regex.Match(texto, "(?<=Primer Apellido: )[A-ZÁÉÍÓÚÑa-záéíóúñ\t\f\cK ]+").Value.Trim
+                segundoApellido = Regex.Match(texto, "(?<=Segundo Apellido: )[A-ZÁÉÍÓÚÑa-záéíóúñ\t\f\cK ]+").Value.Trim
             Else
                 'Persona moral.
-                denominacionRazonSocial = Regex.Match(cts, "(?<=Denominación\/Razón Social: )[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
-                regimenCapital = Regex.Match(cts, "(?<=Régimen Capital: )[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK\ ]+").Value.Trim
+                denominacionRazonSocial = Regex.Match(texto, "(?<=Denominación\/Razón Social: )[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
+                regimenCapital = Regex.Match(texto, "(?<=Régimen Capital: )[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK\ ]+").Value.Trim
             End If
-            Dim nombreComercial As String = Regex.Match(cts, "(?<=Nombre Comercial: )[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
-            Dim fechaInicioOperaciones As String = Regex.Match(cts, "(?<=Fecha inicio de operaciones: )[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
-            Dim estatusPadron As String = Regex.Match(cts, "(?<=Estatus en el padrón: )[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
-            Dim fechaUltimoCambioEstado As String = Regex.Match(cts, "(?<=Fecha de último cambio de estado: )[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
-            Dim codigoPostal As String = Regex.Match(cts, "(?<=Código Postal:)[0-9\t\f\cK]+").Value.Trim
-            Dim tipoVialidad As String = Regex.Match(cts, "(?<=Tipo de Vialidad: )[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
-            Dim nombreVialidad As String = Regex.Match(cts, "(?<=Nombre de Vialidad: )[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
+            Dim nombreComercial As String = Regex.Match(texto, "(?<=Nombre Comercial: )[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
+            Dim fechaInicioOperaciones As String = Regex.Match(texto, "(?<=Fecha inicio de operaciones: )[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
+            Dim estatusPadron As String = Regex.Match(texto, "(?<=Estatus en el padrón: )[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
+            Dim fechaUltimoCambioEstado As String = Regex.Match(texto, "(?<=Fecha de último cambio de estado: )[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
+            Dim codigoPostal As String = Regex.Match(texto, "(?<=Código Postal:)[0-9\t\f\cK]+").Value.Trim
+            Dim tipoVialidad As String = Regex.Match(texto, "(?<=Tipo de Vialidad: )[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
+            Dim nombreVialidad As String = Regex.Match(texto, "(?<=Nombre de Vialidad: )[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
             ' The character class allows spaces, so the match runs into the next label on the same
             ' line: "REFORMA Número Exterior" splits to "REFORMA " (untrimmed). When no "Número"
             ' follows, the value is kept as matched.
@@ -190,42 +188,42 @@ Public Class ConstanciaFiscalSAT
             If partes.Length > 1 Then
                 nombreVialidad = partes(0)
             End If
-            Dim numeroExterior As String = Regex.Match(cts, "(?<=Número Exterior: )[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
-            Dim numeroInterior As String = Regex.Match(cts, "(?<=Número Interior: )[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
+            Dim numeroExterior As String = Regex.Match(texto, "(?<=Número Exterior: )[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
+            Dim numeroInterior As String = Regex.Match(texto, "(?<=Número Interior: )[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
             ' Same cut as above, at the following "Nombre de la Colonia" label; with no label the
             ' value is kept.
             partes = numeroInterior.Split({"Nombre"}, StringSplitOptions.None)
             If partes.Length > 1 Then
                 numeroInterior = partes(0)
             End If
-            Dim nombreColonia As String = Regex.Match(cts, "(?<=Nombre de la Colonia: )[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
-            Dim localidad As String = Regex.Match(cts, "(?<=Nombre de la Localidad: )[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
+            Dim nombreColonia As String = Regex.Match(texto, "(?<=Nombre de la Colonia: )[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
+            Dim localidad As String = Regex.Match(texto, "(?<=Nombre de la Localidad: )[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
             ' Cut at the following "Nombre del Municipio" label; with no label the value is kept.
             partes = localidad.Split({"Nombre"}, StringSplitOptions.None)
             If partes.Length > 1 Then
                 localidad = partes(0)
             End If
-            Dim municipio As String = Regex.Match(cts, "(?<=Nombre del Municipio o Demarcación Territorial: )[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
-            Dim entidadFederativa As String = Regex.Match(cts, "(?<=Nombre de la Entidad Federativa: )[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
+            Dim municipio As String = Regex.Match(texto, "(?<=Nombre del Municipio o Demarcación Territorial: )[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
+            Dim entidadFederativa As String = Regex.Match(texto, "(?<=Nombre de la Entidad Federativa: )[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
             ' Cut at the following "Entre Calle" label; with no label the value is kept.
             partes = entidadFederativa.Split({"Entre"}, StringSplitOptions.None)
             If partes.Length > 1 Then
                 entidadFederativa = partes(0)
             End If
-            Dim entreCalle As String = Regex.Match(cts, "(?<=Entre Calle: )[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
-            Dim yCalle As String = Regex.Match(cts, "(?<=Y Calle: )[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
+            Dim entreCalle As String = Regex.Match(texto, "(?<=Entre Calle: )[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
+            Dim yCalle As String = Regex.Match(texto, "(?<=Y Calle: )[A-ZÁÉÍÓÚÑa-záéíóúñ,0-9\t\f\cK ]+").Value.Trim
             Dim actividadesEconomicas As String = ""
             Dim regimenesSociedad As String = ""
             ' Activities are the lines between the "Página 2 de 2" line and the "Regímenes:" line;
             ' \n in the class lets the match span rows. The header-row pattern is tried only when
             ' this one finds nothing.
-            actividadesEconomicas = Regex.Match(cts, "(?<=Página 2 de 2\n)[A-ZÁÉÍÓÚÑa-záéíóúñ0-9\/\t\f\cK\n ]+(?=\nRegímenes: )").Value.Trim
+            actividadesEconomicas = Regex.Match(texto, "(?<=Página 2 de 2\n)[A-ZÁÉÍÓÚÑa-záéíóúñ0-9\/\t\f\cK\n ]+(?=\nRegímenes: )").Value.Trim
             If String.IsNullOrEmpty(actividadesEconomicas) Then
-                actividadesEconomicas = Regex.Match(cts, "(?<=Orden Actividad Económica Porcentaje Fecha Inicio Fecha Fin\n)[A-ZÁÉÍÓÚÑa-záéíóúñ0-9\/\t\f\cK\n ]+(?=\nRegímenes: )").Value.Trim
+                actividadesEconomicas = Regex.Match(texto, "(?<=Orden Actividad Económica Porcentaje Fecha Inicio Fecha Fin\n)[A-ZÁÉÍÓÚÑa-záéíóúñ0-9\/\t\f\cK\n ]+(?=\nRegímenes: )").Value.Trim
             End If
             ' The 12-character RFC cuts at "Obligaciones", every other length at "Sus"; Split
             ' always yields at least one part, so (0) holds even with no match.
-            regimenesSociedad = Regex.Match(cts, "(?<=Régimen Fecha Inicio Fecha Fin\n)[A-ZÁÉÍÓÚÑa-záéíóúñ0-9\/\t\f\cK\n ]+").Value.Trim
+            regimenesSociedad = Regex.Match(texto, "(?<=Régimen Fecha Inicio Fecha Fin\n)[A-ZÁÉÍÓÚÑa-záéíóúñ0-9\/\t\f\cK\n ]+").Value.Trim
             If rfc.Length = 12 Then
                 regimenesSociedad = regimenesSociedad.Split({"Obligaciones"}, StringSplitOptions.None)(0)
             Else

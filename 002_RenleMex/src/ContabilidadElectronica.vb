@@ -166,7 +166,6 @@ Public Class ContabilidadElectronica
             End Using
 
             'Obtener la infromacion requerida.
-            Dim cts As String = texto.ToString
             ' IgnoreCase lets labels and the uppercase classes match either case; Multiline makes
             ' ^ and $ match at each line.
             Dim options As RegexOptions = RegexOptions.IgnoreCase Or RegexOptions.Multiline

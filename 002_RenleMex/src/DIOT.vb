@@ -140,7 +140,7 @@ Public Class DIOT
                 End Using
             End Using
 
-            Dim textoPDF As String = strTexto.ToString()
+            Dim textoPDF As String = strTexto
             Dim rfc As String = Regex.Match(textoPDF, "\b[A-Z]{3,4}[0-9]{6}[A-Z0-9]{3}\b").Value
             If rfc = "" Then Throw New FormatException("No se encontró el RFC en el documento PDF")
             ' The lazy match must reach a line break, so a name line holding any digit or

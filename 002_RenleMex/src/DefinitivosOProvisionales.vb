@@ -48,7 +48,6 @@ Public Class DefinitivosOProvisionales
                     Continue For
                 End If
                 Utilerias.RegistrarEvento("Procesando la ruta: " & rutaEntrada)
-                Dim total As Integer = archivosPDF.Count
                 For Each archivo As String In archivosPDF
                     Try
 
@@ -136,7 +135,7 @@ Public Class DefinitivosOProvisionales
                 End Using
             End Using
 
-            Dim textoPDF As String = strTexto.ToString()
+            Dim textoPDF As String = strTexto
 
             Dim strDenominacion As String
 
@@ -168,7 +167,6 @@ Public Class DefinitivosOProvisionales
             ' the file is not registered.
             Dim fechaPresentacion As String = Regex.Match(textoPDF, "\d{1,2}/\d{1,2}/\d{4} \d{2}:\d{2}").Value
             Dim regimen As String = Regex.Match(textoPDF, "Mensual|Trimestral|Semestral").Value
-            Dim tipoImpuesto As String = ""
             Dim tipoConcepto As String = ""
             Dim impuestoaCargo As String = ""
             Dim cantidadaCargo As String = ""

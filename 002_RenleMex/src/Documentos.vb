@@ -39,13 +39,7 @@ Public Class Documentos
         Dim LastIndex As Integer
         Dim idx As Integer
         Dim RFC As String
-        Dim Ruta As String
         Dim subdirectorios() As String
-        Dim tFilesPDF() As String
-        Dim tFiles_i As String
-        Dim tFilesPDF_i As String
-        Dim bandPDF As Boolean
-        Dim posPDF As Integer
         Dim ProgresoProc As New ProgresoProcesamiento()
 
         ' A trailing separator is ensured before the path is used for listing and name checks.
@@ -284,15 +278,6 @@ Public Class Documentos
         'Receptor
         Dim rfcReceptor As String
         Dim nombreReceptor As String
-        Dim calleReceptor As String
-        Dim noExtReceptor As String
-        Dim noIntReceptor As String
-        Dim coloniaReceptor As String
-        Dim localidadReceptor As String
-        Dim municipioReceptor As String
-        Dim estadoReceptor As String
-        Dim paisReceptor As String
-        Dim cpReceptor As String
         'Factura
         Dim Folio As String
         Dim FechaFac As String
@@ -304,13 +289,10 @@ Public Class Documentos
         Dim NoSerie As String
         Dim xmlDoc As XmlDocument
         Dim xmlNodesList As XmlNodeList
-        Dim nodes As XmlElement
         Dim ExisteTimbre As Boolean
         Dim ExisteComprobante As Boolean
         Dim nsmgr As XmlNamespaceManager
         Dim versionCFDI As String = ""
-        Dim FormaPago As String
-        Dim CondicionesPago As String
         Dim LugarExpedicion As String
 
         Dim comprobante As XmlNode

@@ -144,7 +144,7 @@ Public Class OpinionCumplimiento
 
 
             ' Convertir para búsqueda
-            Dim contenido As String = texto.ToString()
+            Dim contenido As String = texto
 
             ' RFC y Folio
             Dim matchRFC = System.Text.RegularExpressions.Regex.Match(contenido, "RFC\s+Folio\s*\r?\n([A-Z0-9]+)\s+([A-Z0-9]+)")

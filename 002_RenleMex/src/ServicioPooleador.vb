@@ -96,7 +96,6 @@ Public Class ServicioPooleador
             Dim CentroCostoRE As String = MyAppConfig.AppSettings.Settings("CentroCostoRE").Value
             Dim CentroCostoRR As String = MyAppConfig.AppSettings.Settings("CentroCostoRR").Value
             If sCarpetasEntrada.Length > 0 Then
-                Dim Mensaje1 As String = ""
                 ' IdCliente is row 0, column 0 of table Licencia; a missing or empty table throws
                 ' and skips the whole poll.
                 dsEmpresa = sr.DatosEmpresa(Licencia)

@@ -99,8 +99,8 @@ Public Module Utilerias
             Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Logs")
 
         ' Ensure the folder exists
-        If Not Directory.Exists(Path.Combine({logFolder})) Then _
-        Directory.CreateDirectory(Path.Combine({logFolder}))
+        If Not Directory.Exists(logFolder) Then _
+        Directory.CreateDirectory(logFolder)
 
         ' Creating the folder sits outside the Try, so a failure there reaches the caller.
         Try
@@ -136,8 +136,8 @@ Public Module Utilerias
             Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Logs")
 
         ' Aseguramos que exista
-        If Not Directory.Exists(Path.Combine({logFolder})) Then _
-        Directory.CreateDirectory(Path.Combine({logFolder}))
+        If Not Directory.Exists(logFolder) Then _
+        Directory.CreateDirectory(logFolder)
 
         Try
             Dim filename As String = String.Format("LogErrores_{0:yyyyMMdd}.txt", DateTime.Now)

@@ -1,7 +1,6 @@
 Public Class frmConfigProcesamiento
 
     Private Sub btnExaminar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExaminar.Click
-        Dim dts As New DataSet
 
         Try
 

@@ -122,7 +122,7 @@ Public Class frmPrincipal
                     ' The first successful pass runs before the timer is armed, so the first
                     ' interval counts from the end of that pass.
                     If bandTimer = False Then
-                        pbMelritix.Value = CInt("0")
+                        pbMelritix.Value = 0
                         ProcesarDocumentos(rutas)
                         ' Interval is in milliseconds. For example, the default of "10" minutes
                         ' gives 10 × 60000 = 600000. A non-numeric value throws after the first
@@ -524,7 +524,7 @@ Public Class frmPrincipal
 
         InBoundRule.InterfaceTypes = "All"
         InBoundRule.Name = nombre
-        InBoundRule.Protocol = Convert.ToInt32(6) '6 is tcp
+        InBoundRule.Protocol = 6 '6 is tcp
         InBoundRule.ApplicationName = ruta
 
         ' Add the Inbound Connection Allow Rule.
@@ -563,10 +563,9 @@ Public Class frmPrincipal
                 Dim dirApp As String = System.IO.Path.GetDirectoryName(If(System.Reflection.Assembly.GetExecutingAssembly()?.Location, ""))
                 If Not dirApp Is String.Empty Then
                     'Creamos el servicio
-                    Dim Ruta As String = "RenleMex"
                     ' The quotes around the path keep a folder name with spaces as one value; sc
                     ' needs a space after each "option=".
-                    Dim comando As String = $"create {NombreServicio} binPath= ""{dirApp}\{Ruta}.exe"" start= delayed-auto DisplayName= ""Melritix del servicio de biblioteca digital"""
+                    Dim comando As String = $"create {NombreServicio} binPath= ""{dirApp}\{NombreProcesos}.exe"" start= delayed-auto DisplayName= ""Melritix del servicio de biblioteca digital"""
                     Await EjecutarComando(comando)
                 End If
             End If
@@ -583,7 +582,6 @@ Public Class frmPrincipal
                 Dim dirApp As String = System.IO.Path.GetDirectoryName(If(System.Reflection.Assembly.GetExecutingAssembly()?.Location, ""))
                 If Not dirApp Is String.Empty Then
                     'Eliminamos el servicio
-                    Dim Ruta As String = "RenleMex"
                     Dim comando As String = $"delete {NombreServicio}"
                     ' The stop request is sent before delete so that a running service is not left
                     ' marked for removal while still running.
@@ -621,7 +619,7 @@ Public Class frmPrincipal
             Dim ultimoArchivo As String = Path.Combine(carpetalog, $"Log_{DateTime.Now:yyyyMMdd}.txt")
 
             If File.Exists(ultimoArchivo) Then
-                For Each Linea As String In File.ReadLines(Path.Combine(carpetalog, $"Log_{DateTime.Now:yyyyMMdd}.txt"))
+                For Each Linea As String In File.ReadLines(ultimoArchivo)
                     lbEventosDelDiaServicio.Items.Add(Linea)
                 Next
             End If
@@ -638,7 +636,7 @@ Public Class frmPrincipal
             Dim ultimoArchivo As String = Path.Combine(carpetalog, $"LogErrores_{DateTime.Now:yyyyMMdd}.txt")
 
             If File.Exists(ultimoArchivo) Then
-                lblUltimoErrorDocumento.Text = File.ReadLines(Path.Combine(carpetalog, $"LogErrores_{DateTime.Now:yyyyMMdd}.txt")).Last
+                lblUltimoErrorDocumento.Text = File.ReadLines(ultimoArchivo).Last
             End If
 
         End If
