@@ -312,13 +312,13 @@ Public NotInheritable Class ConstanciaFiscalSAT
         Dim resultado As New DataTable
 
         Try
-            Dim AdaptadorCategorias As New SqlClient.SqlDataAdapter(_comando)
+            Dim adaptador As New SqlClient.SqlDataAdapter(_comando)
 
             ' The connection is opened explicitly, so Fill leaves it open and the Close below is
             ' required.
             ConexionBD.conexion.Open()
 
-            AdaptadorCategorias.Fill(resultado)
+            adaptador.Fill(resultado)
 
             ConexionBD.conexion.Close()
         Catch ex As Exception
@@ -341,12 +341,12 @@ Public NotInheritable Class ConstanciaFiscalSAT
         Dim resultado As New DataTable
 
         Try
-            Dim AdaptadorCategorias As New SqlClient.SqlDataAdapter(_comando)
+            Dim adaptador As New SqlClient.SqlDataAdapter(_comando)
 
             ConexionBD.conexion.Open()
 
             ' Fill does not close a connection it did not open, hence the Close on both paths.
-            AdaptadorCategorias.Fill(resultado)
+            adaptador.Fill(resultado)
 
             ConexionBD.conexion.Close()
         Catch ex As Exception

@@ -90,7 +90,6 @@ Public Class DyPAnual
     ''' </summary>
     Public Shared Function AgregarAnual(RFC As String, IdEmpresa As Integer, RazonSocial As String, Ejercicio As String, TipoComplementaria As String, Periodo As String, NumeroOperacion As String, TipoDeclaracion As String, FechaHoraPresentacion As Date, VencimientoObligacion As Date, LineaCaptura As String, ImportePagar As Decimal, listaConceptos() As String, nombreArchivo As String)
         Dim cmd As New SqlClient.SqlCommand()
-        Dim dtDetallesAnuales As New DataTable()
         Dim idInsertado As Integer
         Dim msgBack As String = ""
         ConexionBD.conexion.Open()
@@ -146,14 +145,14 @@ Public Class DyPAnual
                     Else
                         ' The nth concept updates the nth stored row. Stored rows beyond the
                         ' length of the list are left unchanged.
-                        Dim idDtalleAnual = dtAnuales.Rows(cntConcepto)("IdDetalleAnuales")
+                        Dim idDetalleAnual = dtAnuales.Rows(cntConcepto)("IdDetalleAnuales")
                         If conceptoInfo.Count = 1 Then
-                            DyPAnual.ModificarDetalleAnuales(idDtalleAnual, conceptoInfo(0), 0, 0, 0, cmd, idInsertado, IdEmpresa)
+                            DyPAnual.ModificarDetalleAnuales(idDetalleAnual, conceptoInfo(0), 0, 0, 0, cmd, idInsertado, IdEmpresa)
                         Else
-                            DyPAnual.ModificarDetalleAnuales(idDtalleAnual, conceptoInfo(0), conceptoInfo(1), conceptoInfo(2), conceptoInfo(3), cmd, idInsertado, IdEmpresa)
+                            DyPAnual.ModificarDetalleAnuales(idDetalleAnual, conceptoInfo(0), conceptoInfo(1), conceptoInfo(2), conceptoInfo(3), cmd, idInsertado, IdEmpresa)
                         End If
                     End If
-                    cntConcepto += +1
+                    cntConcepto += 1
                 Next
             End If
             ' The commit comes only after every detail succeeds, so this call never persists a
